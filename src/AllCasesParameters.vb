@@ -1,0 +1,25 @@
+Public Class AllCasesParameters
+    Public CaseId As String = ""
+    Public RefNum As String = ""
+    Public SimRefNum As String = ""
+    Public GT As String = ""
+    Public GTLabel As String = ""
+    Public SimGT As String = ""
+    Public Surname As String = ""
+    Public Address As String = ""
+    Public Postcode As String = ""
+    Public Status As String = ""
+    Public StatusLabel As String = ""
+    Public Stage As String = ""
+    Public StageLabel As String = ""
+    Public GO As String = ""
+    Public GOLabel As String = ""
+    Public HA As String = ""
+    Public HALabel As String = ""
+    Public TA As String = ""
+    Public TALabel As String = ""
+    Public Contractor As String = ""
+    Public ContractorLabel As String = ""
+
+    Public IsFromMyCases As String
+End Class

@@ -1,0 +1,8 @@
+Partial Public Class frmCase
+    Inherits CAMSBasePage
+
+#Region "Declarations"
+
+#End Region
+
+End Class
