@@ -1,0 +1,13 @@
+''' <summary>The security store: pages and case sections by name, and the access groups allowed each.</summary>
+Public Class CC_Security
+
+    Public Function GetControlID(ByVal prmControlName As String) As String
+        Return Convert.ToString(dataBase.Scalar("select controlid from controls where controlname = @p0", prmControlName))
+    End Function
+
+    Public Function GetHasAccessToControl(ByVal prmControlId As String, ByVal prmAccessGroup As String) As Boolean
+        If prmControlId = "" Then Return False
+        Return Convert.ToInt32(dataBase.Scalar("select count(*) from controlaccess where controlid = @p0 and accessgroup = @p1", Convert.ToInt32(prmControlId), prmAccessGroup)) > 0
+    End Function
+
+End Class

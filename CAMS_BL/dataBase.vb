@@ -1,0 +1,50 @@
+Imports System.Configuration
+Imports Npgsql
+
+''' <summary>
+''' The one data-access helper of the business layer: opens the connection named CAMS in
+''' web.config and runs SQL whose values are bound as the parameters @p0, @p1, ...
+''' </summary>
+Public Class dataBase
+
+    Public Shared Function GetConnection() As NpgsqlConnection
+        Dim oConn As New NpgsqlConnection(ConfigurationManager.ConnectionStrings("CAMS").ConnectionString)
+        oConn.Open()
+        Return oConn
+    End Function
+
+    Public Shared Function CreateCommand(ByVal oConn As NpgsqlConnection, ByVal strSql As String, ByVal ParamArray prmValues() As Object) As NpgsqlCommand
+        Dim oCmd As New NpgsqlCommand(strSql, oConn)
+        For i As Integer = 0 To prmValues.Length - 1
+            If prmValues(i) Is Nothing Then
+                oCmd.Parameters.AddWithValue("p" & i, DBNull.Value)
+            Else
+                oCmd.Parameters.AddWithValue("p" & i, prmValues(i))
+            End If
+        Next
+        Return oCmd
+    End Function
+
+    ''' <summary>Fills (or adds to) a DataSet table named prmTable with the rows of the query.</summary>
+    Public Shared Function Fill(ByVal ds As DataSet, ByVal prmTable As String, ByVal strSql As String, ByVal ParamArray prmValues() As Object) As DataSet
+        If ds Is Nothing Then ds = New DataSet
+        Using oConn As NpgsqlConnection = GetConnection()
+            Dim da As New NpgsqlDataAdapter(CreateCommand(oConn, strSql, prmValues))
+            da.Fill(ds, prmTable)
+        End Using
+        Return ds
+    End Function
+
+    Public Shared Function Execute(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Integer
+        Using oConn As NpgsqlConnection = GetConnection()
+            Return CreateCommand(oConn, strSql, prmValues).ExecuteNonQuery()
+        End Using
+    End Function
+
+    Public Shared Function Scalar(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Object
+        Using oConn As NpgsqlConnection = GetConnection()
+            Return CreateCommand(oConn, strSql, prmValues).ExecuteScalar()
+        End Using
+    End Function
+
+End Class

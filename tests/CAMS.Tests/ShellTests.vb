@@ -1,0 +1,88 @@
+Public Class ShellTests
+
+    Private Shared Function CountCases(ByVal status As String) As String
+        Return Db.Scalar("select count(*) from cases where status = @p0", status).ToString
+    End Function
+
+    <Fact>
+    Public Sub AdminLogsInToTheFramesetWithHeaderMenuAndTotals()
+        Db.Exec("insert into cases(status) values('N'), ('N'), ('A'), ('IA'), ('CL'), ('CA')")
+        Dim web As New WebSession
+        Dim frameset As String = web.Login("admin", "admin")
+        Assert.EndsWith("/CAMS/default.htm", web.Url.AbsolutePath)
+        Assert.Contains("frmHeader.aspx", frameset)
+        web.GetPage("frmHeader.aspx")
+        Assert.Equal("System Administrator", web.Text("lblUserName"))
+        web.GetPage("frmHome.aspx")
+        Assert.Contains("ShowWarning('/CAMS/Settings/frmUsers.aspx')", web.Html)
+        Assert.Equal(CountCases("N"), web.Text("lblTotNormal"))
+        Assert.Equal(CountCases("A"), web.Text("lblTotAtt"))
+        Assert.Equal(CountCases("IA"), web.Text("lblTotImAtt"))
+        Assert.Equal(CountCases("CL"), web.Text("lblTotClosed"))
+        Assert.Equal(CountCases("CA"), web.Text("lblTotCanc"))
+        Assert.DoesNotContain("lblAGNormal", web.Html)
+    End Sub
+
+    <Fact>
+    Public Sub AnHASeesHisOwnCounts()
+        Dim ha As Integer = Db.AddUser("shellha", "pw", "HA")
+        Db.Exec("insert into cases(status, ha) values('N', @p0), ('IA', @p0), ('IA', @p0)", ha)
+        Dim web As New WebSession
+        web.Login("shellha", "pw")
+        web.GetPage("frmHome.aspx")
+        Assert.Equal("1", web.Text("lblAGNormal"))
+        Assert.Equal("0", web.Text("lblAGAtt"))
+        Assert.Equal("2", web.Text("lblAGImAtt"))
+        Assert.Equal(CountCases("IA"), web.Text("lblTotImAtt"))
+    End Sub
+
+    <Fact>
+    Public Sub AWrongPasswordOrLoginIsRefused()
+        Dim web As New WebSession
+        web.Login("admin", "wrong")
+        Assert.Equal("Invalid password, please try again.", web.Text("lblMsgPassword"))
+        web.Login("nobody", "admin")
+        Assert.Equal("Invalid User.", web.Text("lblMsgUser"))
+    End Sub
+
+    <Fact>
+    Public Sub AnInsideOnlyUserIsRefusedFromOutside()
+        Db.AddUser("insider", "pw", "TA", "N")
+        Dim web As New WebSession With {.Referer = "http://elsewhere.example/portal/cams/frmLogin.aspx"}
+        web.Login("insider", "pw")
+        Assert.Equal("User not allowed to login outside Fold.", web.Text("lblMsgUser"))
+        Dim inside As New WebSession
+        inside.Login("insider", "pw")
+        Assert.EndsWith("/CAMS/default.htm", inside.Url.AbsolutePath)
+    End Sub
+
+    <Fact>
+    Public Sub AfterLogoutPagesSendTheBrowserToLogin()
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("frmHome.aspx")
+        Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx""", web.PostBack("mnuCams$lnbLogout"))
+        Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx?errid=13""", web.GetPage("frmHome.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub TheHomePageReportsTheStatusChangeRun()
+        Db.Exec("delete from batchlog")
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("frmHome.aspx")
+        Assert.Contains("The process did not run as scheduled", web.Text("lblMessage"))
+        Db.Exec("insert into batchlog(runtime, caseschanged) values(current_date + time '06:30', 7)")
+        web.GetPage("frmHome.aspx")
+        Assert.Equal("Case status change process run on: " & Date.Today.ToString("dd/MM/yyyy") & " 06:30 - 7 Cases had their status changed.", web.Text("lblMessage"))
+    End Sub
+
+    <Fact>
+    Public Sub TheMessagePageShowsAccessDenied()
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("frmMessage.aspx?redirect=/CAMS/Search/frmAllCases.aspx&errid=11")
+        Assert.Equal("Access Denied", web.Text("lblMessage"))
+    End Sub
+
+End Class
