@@ -70,8 +70,8 @@ Public Class frmUsers
             Me.ValidateUser(UserLogged)
         End If
 
-        Me.mnuCams.CurrentGroup = MENUITEMS.Settings
-        Me.mnuCams.CurrentItem = MENUITEMS.Settings_Users
+        Me.mnuCams.CurrentGroup = Constants.MENU_SETTINGS_ID
+        Me.mnuCams.CurrentItem = Constants.MENU_SETTINGS_USERS_ID
 
         Me.txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
         Me.chkActNotification.Attributes.Add("onclick", "chkActNotification_onCheckedChanged()")
