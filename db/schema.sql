@@ -328,3 +328,23 @@ create or replace view case_targets as
     (3, sl21_target(c.appaproval, c.apprevsch), c.appsl21),
     (4, comp_target(c.appaproval, c.granttypeid, c.ogsgranttypeid), c.wccomp)) as t(reminderid, target, actual)
   join reminders r on r.reminderid = t.reminderid;
+
+-- Case status-change process (run daily): every open case (not CL/CA) whose reminder flag is on becomes IA
+-- when a milestone's target is past with no actual date, A when one is within its TTTRBRT weeks, N otherwise;
+-- the run is logged in batchlog with the number of cases changed, which it returns.
+create or replace function case_status_change() returns integer language plpgsql as $$
+declare n integer;
+begin
+  with s as (
+    select c.caseid,
+      case when bool_or(t.actual is null and t.target < current_date) then 'IA'
+           when bool_or(t.actual is null and t.target - 7 * t.tttrbrt <= current_date) then 'A'
+           else 'N' end as status
+    from cases c join case_targets t on t.caseid = c.caseid
+    where c.reminder = '1' and c.status not in ('CL', 'CA')
+    group by c.caseid)
+  update cases c set status = s.status from s where c.caseid = s.caseid and c.status <> s.status;
+  get diagnostics n = row_count;
+  insert into batchlog (runtime, caseschanged) values (now(), n);
+  return n;
+end $$;

@@ -24,6 +24,7 @@ if ! su postgres -c "psql -qtAc \"select 1 from pg_database where datname='$DB'\
     PGPASSWORD=cams psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U cams -d "$DB" -f "$ROOT/db/$f.sql"
   done
 fi
+PGPASSWORD=cams psql -qtA -h 127.0.0.1 -U cams -d "$DB" -c "select case_status_change()" > /dev/null  # the case status-change process, once
 
 # fastcgi-mono-server4 (stubs/ on its PATH for the VB page compiler) and nginx in front of it
 FPORT=$((PORT + 1000))

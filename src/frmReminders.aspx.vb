@@ -43,7 +43,7 @@ Public Class frmReminders
             If Not userObj Is Nothing Then
 
                 If HasAccessTo(GetControlID("frmReminders.aspx"), userObj.AccessGroup) = False Then
-                    RedirectToMsgPage(msgType.AccessDenied, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
 
@@ -51,8 +51,8 @@ Public Class frmReminders
             ValidateUser()
         End If
 
-        mnuCams.CurrentGroup = GroupMenu.Admin
-        mnuCams.CurrentItem = Admin.Reminders
+        mnuCams.CurrentGroup = Constants.MENU_SETTINGS_ID
+        mnuCams.CurrentItem = Constants.MENU_SETTINGS_THRESHOLD_ID
         txtThresholdM.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
         txtThresholdW.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
         txtTTTRBRT.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
