@@ -30,7 +30,7 @@ Public Class frmContractorWork
         mnuCams.CurrentItem = 65
     End Sub
 
-    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Protected Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.RedirectToHome()
     End Sub
 End Class

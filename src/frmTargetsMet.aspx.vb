@@ -107,4 +107,7 @@ Public Class frmTargetsMet
         End If
 
     End Sub
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Me.RedirectToHome()
+    End Sub
 End Class
