@@ -1,0 +1,124 @@
+Imports System.IO
+Imports System.Net.Http
+Imports System.Net.Http.Headers
+Imports System.Reflection
+Imports System.Runtime.CompilerServices
+
+Public Class SpreadsheetTests
+
+    ' A workbook of tests/CAMS.Tests/data (made with a spreadsheet program).
+    Private Shared Function DataFile(ByVal name As String, <CallerFilePath> Optional ByVal source As String = "") As Byte()
+        Return File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(source), "data", name))
+    End Function
+
+    ' Posts the import page's form as a browser does with a chosen file (multipart), through the session's own client.
+    Private Shared Function Upload(ByVal web As WebSession, ByVal fileName As String, ByVal content As Byte()) As String
+        Dim client As HttpClient = CType(GetType(WebSession).GetField("_client", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(web), HttpClient)
+        Dim form As New MultipartFormDataContent
+        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
+        fields("btnImport") = "Import"
+        For Each f As KeyValuePair(Of String, String) In fields
+            Dim part As New StringContent(f.Value)
+            part.Headers.ContentDisposition = New ContentDispositionHeaderValue("form-data") With {.Name = """" & f.Key & """"}
+            form.Add(part)
+        Next
+        Dim filePart As New ByteArrayContent(content)
+        filePart.Headers.ContentDisposition = New ContentDispositionHeaderValue("form-data") With {.Name = """fileField""", .FileName = """" & fileName & """"}
+        filePart.Headers.ContentType = New MediaTypeHeaderValue("application/vnd.ms-excel")
+        form.Add(filePart)
+        web.Html = client.PostAsync(web.Url, form).Result.Content.ReadAsStringAsync().Result
+        Return web.Html
+    End Function
+
+    <Fact>
+    Public Sub ImportingAWorkbookAddsAndUpdatesCasesAndLogsTheRowWithAnUnknownHA()
+        Db.Exec("delete from cases where caseid in ('XA9001', 'XA9002', 'XA9003')")
+        Db.Exec("delete from clients where applidn in ('XA900001A', 'XA900002B', 'XA900003C')")
+        Dim ha As Integer = Db.AddUser("sheetha", "pw", "HA")
+        Db.Exec("update users set abbreviation = 'X9' where userid = @p0", ha)
+        Db.Exec("insert into grantoffices(grantofficeid, name) values('X9', 'Import office') on conflict do nothing")
+        Db.Exec("insert into contractors(companyname) select 'XA9 Builders' where not exists (select 1 from contractors where companyname = 'XA9 Builders')")
+        Db.Exec("insert into clients(applidn, surname) values('XA900002B', 'Oldfield')")
+        Db.Exec("insert into cases(caseid, applidn, status, ha, comments) values('XA9002', 'XA900002B', 'N', @p0, 'before')", ha)
+
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("Spreadsheet/frmImport.aspx")
+        Assert.Contains("multipart/form-data", web.Html)
+        Upload(web, "import.xls", DataFile("import.xls"))
+
+        Assert.Equal("File has been uploaded successfully.", web.Text("lblMsgImport"))
+        Dim log As String = web.Text("txtLog")
+        Assert.Contains("File Name" & vbTab & vbTab & ":  import.xls" & vbCr, log)
+        Assert.Contains("Total Records" & vbTab & ":  3" & vbCr & "Total Records Added" & vbTab & ":  1" & vbCr &
+                        "Total Records Updated" & vbTab & ":  1" & vbCr & "Total Records Failed" & vbTab & ":  1" & vbCr, log)
+        Assert.EndsWith(vbCr & "CASE NOT PROCESSED: Unknown HA" & vbCr & vbTab & "XA9003", log)
+
+        Assert.Equal("XA900001A|Newsome|Mrs|" & ha & "|X9|DFG|XA9 Builders|2024-02-01|2500.50|N|admin",
+                     Db.Scalar("select c.applidn || '|' || cl.surname || '|' || t.description || '|' || c.ha || '|' || c.grantofficeid || '|' || c.granttypeid || '|' || co.companyname || '|' || c.appdate || '|' || c.wcovercost || '|' || c.status || '|' || c.addedby from cases c join clients cl on cl.applidn = c.applidn join titles t on t.idsequence = cl.title join contractors co on co.contractorid = c.contractorid where c.caseid = 'XA9001'"))
+        ' The completion-paid date closes the updated case, whatever status the sheet gives.
+        Assert.Equal("CL|2024-03-20|Imported update|admin", Db.Scalar("select status || '|' || wccomp || '|' || comments || '|' || changedby from cases where caseid = 'XA9002'"))
+        Assert.Equal(0L, Db.Scalar("select count(*) from cases where caseid = 'XA9003'"))
+    End Sub
+
+    <Fact>
+    Public Sub TheImportRefusesAnEmptyUploadAFileThatIsNotXlsAndAWrongHeaderRow()
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("Spreadsheet/frmImport.aspx")
+        Dim logs As Object = Db.Scalar("select count(*) from importlog")
+        Upload(web, "empty.xls", New Byte() {})
+        Assert.Equal("Please select a file to import.", web.Text("lblMsgImport"))
+        Upload(web, "cases.txt", DataFile("import.xls"))
+        Assert.Equal("Please select a valid Excel file.", web.Text("lblMsgImport"))
+        Upload(web, "wrongheader.xls", DataFile("wrongheader.xls"))
+        Assert.Equal("File not standarized. Please verify the number of columns of the spreadsheet.", web.Text("lblMsgImport"))
+        Assert.Equal(logs, Db.Scalar("select count(*) from importlog"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportingAQuarterGivesItsCasesWithTheCaseIdAndPersonalColumnsHiddenWhenAsked()
+        Db.Exec("delete from cases where caseid in ('XE9001', 'XE9002', 'XE9003')")
+        Db.Exec("insert into clients(applidn, surname) values('XE900001A', 'Exportsurname') on conflict do nothing")
+        Db.Exec("insert into cases(caseid, applidn, status, ogrefnum, dateadded) values('XE9001', 'XE900001A', 'N', 'XE/1', '2001-05-10'), " &
+                "('XE9002', 'XE900001A', 'N', 'XE/2', '2001-08-10'), ('XE9003', 'XE900001A', 'CA', 'XE/3', '2001-06-30')")
+        Dim web As New WebSession
+        web.Login("admin", "admin")
+        web.GetPage("Spreadsheet/frmExportCases.aspx")
+        Assert.Contains("frmPrintExportCases.aspx?yearini=", web.Html)
+        Dim status As String = WebSession.FormFields(web.Html)("ddlStatus")
+        Assert.Equal("All", status)
+
+        Dim query As String = "Spreadsheet/frmPrintExportCases.aspx?yearini=2001&yearend=2002&quarter=Q1&status="
+        Dim all As String = web.GetPage(query & status & "&remid=false&perinfo=false")
+        Assert.Contains("&nbsp;XE9001", all)
+        Assert.Contains("&nbsp;XE9003", all)
+        Assert.DoesNotContain("XE9002", all)
+        Assert.Contains("Exportsurname", all)
+        Assert.DoesNotContain("XE9003", web.GetPage(query & "N&remid=false&perinfo=false"))
+        Dim hidden As String = web.GetPage(query & "N&remid=true&perinfo=true")
+        Assert.Contains("XE/1", hidden)
+        Assert.DoesNotContain("XE9001", hidden)
+        Assert.DoesNotContain("Exportsurname", hidden)
+        Assert.DoesNotContain("Surname", hidden)
+    End Sub
+
+    <Fact>
+    Public Sub WorkingOfflineAnHAGetsOnlyHisOpenCasesInHAStages()
+        Db.Exec("delete from cases where caseid in ('XW9001', 'XW9002', 'XW9003', 'XW9004')")
+        Dim ha As Integer = Db.AddUser("xwone", "pw", "HA")
+        Dim other As Integer = Db.AddUser("xwtwo", "pw", "HA")
+        Db.Exec("insert into cases(caseid, status, stage, ha) values('XW9001', 'N', 'OG', @p0), ('XW9002', 'N', 'SL21', @p0), " &
+                "('XW9003', 'CL', 'APP', @p0), ('XW9004', 'IA', 'OG', @p1)", ha, other)
+        Dim web As New WebSession
+        web.Login("xwone", "pw")
+        Assert.Contains("window.open('frmPrintWorkOffline.aspx')", System.Web.HttpUtility.HtmlDecode(web.GetPage("Spreadsheet/frmWorkOffline.aspx")))
+        Dim sheet As String = web.GetPage("Spreadsheet/frmPrintWorkOffline.aspx")
+        Assert.Contains("&nbsp;XW9001", sheet)
+        Assert.Contains("Completed on Site", sheet)
+        For Each caseId As String In {"XW9002", "XW9003", "XW9004"}
+            Assert.DoesNotContain(caseId, sheet)
+        Next
+    End Sub
+
+End Class
