@@ -83,5 +83,5 @@ Partial Public Class frmGrantTypes
     '''<summary>
     '''mnuCams control.
     '''</summary>
-    Protected WithEvents mnuCams As Global.Menu
+    Protected WithEvents mnuCams As Global.CAMS.Menu
 End Class

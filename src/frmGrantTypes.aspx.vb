@@ -36,13 +36,13 @@ Public Class frmGrantTypes
         ' Return stops the rest of the load from running for a user without access or without a
         ' session.
         If oUser Is Nothing OrElse Not HasAccessTo(GetControlID("frmGrantTypes.aspx"), oUser.AccessGroup) Then
-            RedirectToMsgPage(CAMS.frmMsgPage.InfoMsg.NO_ACCESS_TO_REQUIRED_PAGE, "")
+            RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
             Return
         End If
 
         'Set the top menu
-        mnuCams.CurrentGroup = ObjModule.MAINTENANCE
-        mnuCams.CurrentItem = ObjPage.GRANT_TYPES
+        mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+        mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_GRANTTYPE_ID
 
         'Event to avoid entering non-digit values for Records Per Page textBox.
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
@@ -298,7 +298,7 @@ Public Class frmGrantTypes
         If Not objEGrantType Is Nothing Then
             ' A successful delete resets the form to insert mode and reloads the list without the
             ' deleted type.
-            If Not objGrantType.DeleteGrantOffice(objEGrantType, sMessage) Then
+            If Not objGrantType.DeleteGrantType(objEGrantType, sMessage) Then
                 'Grant type doesn't exist.
                 If sMessage = "NOEXISTS" Then
                     lblValAbbrev.Text = "Doesn't exist in database"
