@@ -1,7 +1,4 @@
 Imports System.IO
-Imports System.Net.Http
-Imports System.Net.Http.Headers
-Imports System.Reflection
 Imports System.Runtime.CompilerServices
 
 Public Class SpreadsheetTests
@@ -9,25 +6,6 @@ Public Class SpreadsheetTests
     ' A workbook of tests/CAMS.Tests/data (made with a spreadsheet program).
     Private Shared Function DataFile(ByVal name As String, <CallerFilePath> Optional ByVal source As String = "") As Byte()
         Return File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(source), "data", name))
-    End Function
-
-    ' Posts the import page's form as a browser does with a chosen file (multipart), through the session's own client.
-    Private Shared Function Upload(ByVal web As WebSession, ByVal fileName As String, ByVal content As Byte()) As String
-        Dim client As HttpClient = CType(GetType(WebSession).GetField("_client", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(web), HttpClient)
-        Dim form As New MultipartFormDataContent
-        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
-        fields("btnImport") = "Import"
-        For Each f As KeyValuePair(Of String, String) In fields
-            Dim part As New StringContent(f.Value)
-            part.Headers.ContentDisposition = New ContentDispositionHeaderValue("form-data") With {.Name = """" & f.Key & """"}
-            form.Add(part)
-        Next
-        Dim filePart As New ByteArrayContent(content)
-        filePart.Headers.ContentDisposition = New ContentDispositionHeaderValue("form-data") With {.Name = """fileField""", .FileName = """" & fileName & """"}
-        filePart.Headers.ContentType = New MediaTypeHeaderValue("application/vnd.ms-excel")
-        form.Add(filePart)
-        web.Html = client.PostAsync(web.Url, form).Result.Content.ReadAsStringAsync().Result
-        Return web.Html
     End Function
 
     <Fact>
@@ -45,7 +23,7 @@ Public Class SpreadsheetTests
         web.Login("admin", "admin")
         web.GetPage("Spreadsheet/frmImport.aspx")
         Assert.Contains("multipart/form-data", web.Html)
-        Upload(web, "import.xls", DataFile("import.xls"))
+        web.Upload("fileField", "import.xls", DataFile("import.xls"), "btnImport", "Import")
 
         Assert.Equal("File has been uploaded successfully.", web.Text("lblMsgImport"))
         Dim log As String = web.Text("txtLog")
@@ -67,11 +45,11 @@ Public Class SpreadsheetTests
         web.Login("admin", "admin")
         web.GetPage("Spreadsheet/frmImport.aspx")
         Dim logs As Object = Db.Scalar("select count(*) from importlog")
-        Upload(web, "empty.xls", New Byte() {})
+        web.Upload("fileField", "empty.xls", New Byte() {}, "btnImport", "Import")
         Assert.Equal("Please select a file to import.", web.Text("lblMsgImport"))
-        Upload(web, "cases.txt", DataFile("import.xls"))
+        web.Upload("fileField", "cases.txt", DataFile("import.xls"), "btnImport", "Import")
         Assert.Equal("Please select a valid Excel file.", web.Text("lblMsgImport"))
-        Upload(web, "wrongheader.xls", DataFile("wrongheader.xls"))
+        web.Upload("fileField", "wrongheader.xls", DataFile("wrongheader.xls"), "btnImport", "Import")
         Assert.Equal("File not standarized. Please verify the number of columns of the spreadsheet.", web.Text("lblMsgImport"))
         Assert.Equal(logs, Db.Scalar("select count(*) from importlog"))
     End Sub

@@ -37,6 +37,22 @@ Public Class WebSession
         Return Send(msg)
     End Function
 
+    ''' <summary>Posts the current page's form as multipart, with a chosen file in the file input fileField.</summary>
+    Public Function Upload(ByVal fileField As String, ByVal fileName As String, ByVal content As Byte(), ByVal ParamArray pairs() As String) As String
+        Dim form As New MultipartFormDataContent
+        Dim fields As Dictionary(Of String, String) = FormFields(Html)
+        For i As Integer = 0 To pairs.Length - 2 Step 2
+            fields(pairs(i)) = pairs(i + 1)
+        Next
+        For Each f As KeyValuePair(Of String, String) In fields
+            form.Add(New StringContent(f.Value), """" & f.Key & """")
+        Next
+        Dim filePart As New ByteArrayContent(content)
+        filePart.Headers.ContentType = New Headers.MediaTypeHeaderValue("application/vnd.ms-excel")
+        form.Add(filePart, """" & fileField & """", """" & fileName & """")
+        Return Send(New HttpRequestMessage(HttpMethod.Post, Url) With {.Content = form})
+    End Function
+
     Public Function PostBack(ByVal eventTarget As String, ByVal ParamArray pairs() As String) As String
         Dim all As New List(Of String)({"__EVENTTARGET", eventTarget, "__EVENTARGUMENT", ""})
         all.AddRange(pairs)
