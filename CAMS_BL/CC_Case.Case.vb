@@ -1,0 +1,206 @@
+Imports System.Globalization
+Imports Npgsql
+
+Partial Public Class CC_Case
+
+#Region "Case columns"
+
+    ' The cases table's columns the page writes, named as the EC_Case properties; by kind of value.
+    Private Shared ReadOnly DATE_COLUMNS() As String = {"ogrefsche", "ogccontact", "ogcvisited", "ogamdsche", "archspreq", "archsprec", "archwdreq", "archwdrec",
+        "cdlandreq", "cdlandrec", "cdmortreq", "cdmortrec", "cdproofreq", "cdproofrec", "appdate", "appaproval", "apprevsch", "appsl20req", "appsl20rec",
+        "appsl21", "sl21confassig", "sl21onsite", "wccos", "wccomp", "wcdaterec"}
+    Private Shared ReadOnly MONEY_COLUMNS() As String = {"appclientportion", "appfoldint", "wcovercost", "wcgrant", "wcsovercost", "wcsgrant"}
+    Private Shared ReadOnly ID_COLUMNS() As String = {"ha", "ta", "professionalid", "contractorid"}
+    Private Shared ReadOnly KEY_COLUMNS() As String = {"applidn", "reasonid", "granttypeid", "grantofficeid", "ogsgranttypeid", "appmoney"}
+    Private Shared ReadOnly TEXT_COLUMNS() As String = {"status", "reminder", "ogrefnum", "ogsimult", "ogsrefnum", "archbcontrol", "cdlandcons", "cdmortcons", "cdproof",
+        "appmoneydesc", "appsl20a", "appsl20b", "appsl20c", "wcbcontrol", "wccommcard", "wccompcard", "wchr7", "wcniceic", "wcfinalinv", "wcsnag",
+        "wcotherdoc", "wcdescdoc", "comments"}
+
+    Private Shared Function CaseColumns() As String()
+        Dim cols As New List(Of String)
+        cols.AddRange(DATE_COLUMNS) : cols.AddRange(MONEY_COLUMNS) : cols.AddRange(ID_COLUMNS)
+        cols.AddRange(KEY_COLUMNS) : cols.AddRange(TEXT_COLUMNS)
+        Return cols.ToArray
+    End Function
+
+    ''' <summary>A dd/MM/yyyy string as a date, or Nothing (NULL) when empty.</summary>
+    Friend Shared Function ToDate(ByVal prmValue As String) As Object
+        If prmValue Is Nothing OrElse prmValue.Trim = "" Then Return Nothing
+        Return Date.ParseExact(prmValue.Trim, New String() {"dd/MM/yyyy", "d/M/yyyy"}, CultureInfo.InvariantCulture, DateTimeStyles.None)
+    End Function
+
+    ''' <summary>The value of the entity's property for a column, as the column stores it.</summary>
+    Private Shared Function ToDb(ByVal prmCase As EC_Case, ByVal prmColumn As String) As Object
+        Dim s As String = Convert.ToString(CallByName(prmCase, prmColumn, CallType.Get)).Trim
+        If Array.IndexOf(TEXT_COLUMNS, prmColumn) >= 0 Then Return s
+        If s = "" Then Return Nothing
+        If Array.IndexOf(DATE_COLUMNS, prmColumn) >= 0 Then Return ToDate(s)
+        If Array.IndexOf(MONEY_COLUMNS, prmColumn) >= 0 Then Return Decimal.Parse(s, CultureInfo.InvariantCulture)
+        If Array.IndexOf(ID_COLUMNS, prmColumn) >= 0 Then Return CInt(s)
+        Return s
+    End Function
+
+    ''' <summary>A stored value as the page shows it: dates dd/MM/yyyy, money with a dot, NULL as "".</summary>
+    Private Shared Function ToText(ByVal prmValue As Object) As String
+        If prmValue Is DBNull.Value Then Return ""
+        If TypeOf prmValue Is Date Then Return CDate(prmValue).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture)
+        Return Convert.ToString(prmValue, CultureInfo.InvariantCulture).Trim
+    End Function
+
+    ''' <summary>The stage the case has reached, from the last milestone date entered.</summary>
+    Friend Shared Function GetStage(ByVal prmCase As EC_Case) As String
+        With prmCase
+            If ToDate(.WCCOMP) IsNot Nothing Then Return "COMP"
+            If ToDate(.WCCOS) IsNot Nothing Then Return "COS"
+            If ToDate(.SL21OnSite) IsNot Nothing Then Return "OS"
+            If ToDate(.AppSL21) IsNot Nothing Then Return "SL21"
+            If ToDate(.AppAproval) IsNot Nothing Then Return "APQ"
+            If ToDate(.AppDate) IsNot Nothing Then Return "APP"
+            If ToDate(.OGCContact) IsNot Nothing OrElse ToDate(.OGCVisited) IsNot Nothing Then Return "OG"
+        End With
+        Return "PRELIM"
+    End Function
+
+#End Region
+
+#Region "Case"
+
+    ''' <summary>The case with its estimates (company names joined), every field trimmed; Nothing when not found.</summary>
+    Public Function GetCaseByID(ByVal prmCaseId As String) As EC_Case
+        Dim ds As DataSet = dataBase.Fill(Nothing, "CASE", "select * from cases where caseid = @p0", prmCaseId.Trim)
+        If ds.Tables(0).Rows.Count = 0 Then Return Nothing
+        Dim dr As DataRow = ds.Tables(0).Rows(0)
+        Dim oCase As New EC_Case
+        For Each col As String In CaseColumns()
+            CallByName(oCase, col, CallType.Let, ToText(dr(col)))
+        Next
+        oCase.CaseID = ToText(dr("caseid"))
+        oCase.Stage = ToText(dr("stage"))
+        oCase.AddedBy = ToText(dr("addedby"))
+        oCase.ChangedBy = ToText(dr("changedby"))
+
+        dataBase.Fill(ds, "COESTIMATES", "select e.contractorid, c.companyname, e.datereq, e.daterec, e.newestimate from coestimates e join contractors c on c.contractorid = e.contractorid where e.caseid = @p0 order by c.companyname", oCase.CaseID)
+        Dim lst As New List(Of EC_CoEstimates)
+        For Each drEst As DataRow In ds.Tables("COESTIMATES").Rows
+            lst.Add(New EC_CoEstimates With {.ContractorID = drEst("contractorid"), .Name = ToText(drEst("companyname")),
+                    .DateReq = ToText(drEst("datereq")), .DateRec = ToText(drEst("daterec")), .NewEstimate = ToText(drEst("newestimate"))})
+        Next
+        If lst.Count > 0 Then oCase.CoEstimates = lst.ToArray
+        Return oCase
+    End Function
+
+    ''' <summary>Adds the case and its estimates; the new case id goes into prmCase.CaseID.</summary>
+    Public Function SaveCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
+        Dim cols() As String = CaseColumns()
+        Dim values As New List(Of Object)
+        Dim marks As New List(Of String)
+        For Each col As String In cols
+            marks.Add("@p" & values.Count) : values.Add(ToDb(prmCase, col))
+        Next
+        Dim strSql As String = "insert into cases (" & String.Join(", ", cols) & ", stage, addedby) values (" & String.Join(", ", marks) &
+            ", @p" & values.Count & ", @p" & values.Count + 1 & ") returning caseid"
+        values.Add(GetStage(prmCase)) : values.Add(prmCase.AddedBy)
+        Try
+            Using oConn As NpgsqlConnection = dataBase.GetConnection()
+                Using oTrans As NpgsqlTransaction = oConn.BeginTransaction()
+                    prmCase.CaseID = dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteScalar().ToString
+                    SaveCoEstimates(oConn, prmCase)
+                    oTrans.Commit()
+                End Using
+            End Using
+            Return True
+        Catch ex As Exception
+            prmMessage = ex.Message
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Writes the case and replaces its estimates; "NOEXISTS" when there is no such case.</summary>
+    Public Function UpdateCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
+        Dim values As New List(Of Object)
+        Dim sets As New List(Of String)
+        For Each col As String In CaseColumns()
+            sets.Add(col & " = @p" & values.Count) : values.Add(ToDb(prmCase, col))
+        Next
+        Dim n As Integer = values.Count
+        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", stage = @p" & n & ", changedby = @p" & n + 1 &
+            ", datechanged = now() where caseid = @p" & n + 2
+        values.Add(GetStage(prmCase)) : values.Add(prmCase.ChangedBy) : values.Add(prmCase.CaseID)
+        Try
+            Using oConn As NpgsqlConnection = dataBase.GetConnection()
+                Using oTrans As NpgsqlTransaction = oConn.BeginTransaction()
+                    If dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteNonQuery() = 0 Then
+                        prmMessage = "NOEXISTS"
+                        Return False
+                    End If
+                    SaveCoEstimates(oConn, prmCase)
+                    oTrans.Commit()
+                End Using
+            End Using
+            Return True
+        Catch ex As Exception
+            prmMessage = ex.Message
+            Return False
+        End Try
+    End Function
+
+    Private Sub SaveCoEstimates(ByVal oConn As NpgsqlConnection, ByVal prmCase As EC_Case)
+        dataBase.CreateCommand(oConn, "delete from coestimates where caseid = @p0", prmCase.CaseID).ExecuteNonQuery()
+        If prmCase.CoEstimates Is Nothing Then Exit Sub
+        For Each oEst As EC_CoEstimates In prmCase.CoEstimates
+            dataBase.CreateCommand(oConn, "insert into coestimates (caseid, contractorid, datereq, daterec, newestimate) values (@p0, @p1, @p2, @p3, @p4)",
+                prmCase.CaseID, oEst.ContractorID, ToDate(oEst.DateReq), ToDate(oEst.DateRec), If(oEst.NewEstimate = "Y", "Y", "N")).ExecuteNonQuery()
+        Next
+    End Sub
+
+    ''' <summary>Deletes the case and its estimates; "NOEXISTS" when there is no such case.</summary>
+    Public Function DeleteCase(ByVal prmCase As EC_Case, ByRef prmMessage As String) As Boolean
+        Try
+            If dataBase.Execute("delete from cases where caseid = @p0", prmCase.CaseID.Trim) = 0 Then
+                prmMessage = "NOEXISTS"
+                Return False
+            End If
+            Return True
+        Catch ex As Exception
+            prmMessage = ex.Message
+            Return False
+        End Try
+    End Function
+
+#End Region
+
+#Region "Targets and reminders"
+
+    ' The targets come from the database functions the reminders, the status-change process and the
+    ' reports use too; "" when there is no start date.
+    Private Function TargetText(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As String
+        Return ToText(dataBase.Scalar(strSql, prmValues))
+    End Function
+
+    Public Function GetVisitTarget(ByVal prmClientContact As String, ByVal prmRefSchedule As String) As String
+        Return TargetText("select visit_target(@p0::date, @p1::date)", ToDate(prmClientContact), ToDate(prmRefSchedule))
+    End Function
+
+    Public Function GetApplicationTarget(ByVal prmClientVisited As String, ByVal prmAmendedSch As String, ByVal prmGrantType As String, ByVal prmSGrantType As String) As String
+        Return TargetText("select application_target(@p0::date, @p1::date, @p2, @p3)", ToDate(prmClientVisited), ToDate(prmAmendedSch), prmGrantType, prmSGrantType)
+    End Function
+
+    Public Function GetSL21Target(ByVal prmApproval As String, ByVal prmRevisedSch As String) As String
+        Return TargetText("select sl21_target(@p0::date, @p1::date)", ToDate(prmApproval), ToDate(prmRevisedSch))
+    End Function
+
+    Public Function GetCompTarget(ByVal prmApproval As String, ByVal prmGrantType As String, ByVal prmSGrantType As String) As String
+        Return TargetText("select comp_target(@p0::date, @p1, @p2)", ToDate(prmApproval), prmGrantType, prmSGrantType)
+    End Function
+
+    ''' <summary>
+    ''' The case's reminders raised today: each milestone not yet done whose target is past or within its
+    ''' TTTRBRT weeks (REMINDERID, DESCRIPTION, TARGET).
+    ''' </summary>
+    Public Function GetRemindersByCase(ByVal prmCaseId As String) As DataSet
+        Return dataBase.Fill(Nothing, "REMINDERS", "select reminderid, description, to_char(target, 'DD/MM/YYYY') as target from case_targets where caseid = @p0 and actual is null and target <= current_date + 7 * tttrbrt order by reminderid", prmCaseId.Trim)
+    End Function
+
+#End Region
+
+End Class

@@ -1,0 +1,75 @@
+''' <summary>
+''' A case as the case page reads and writes it: every field a String (dates dd/MM/yyyy, money with a
+''' dot, flags Y/N), except the contractor estimates. The property names are the cases table's columns.
+''' </summary>
+Public Class EC_Case
+    Public Property CaseID As String
+    Public Property ApplIDN As String
+    Public Property Status As String
+    Public Property ReasonId As String
+    Public Property Stage As String
+    Public Property Reminder As String
+    Public Property GrantTypeId As String
+    Public Property GrantOfficeId As String
+    Public Property HA As String
+    Public Property OGRefSche As String
+    Public Property OGCContact As String
+    Public Property OGCVisited As String
+    Public Property OGAmdSche As String
+    Public Property OGRefNum As String
+    Public Property OGSimult As String
+    Public Property OGSGrantTypeId As String
+    Public Property OGSRefNum As String
+    Public Property ProfessionalId As String
+    Public Property ArchBControl As String
+    Public Property ArchSPReq As String
+    Public Property ArchSPRec As String
+    Public Property ArchWDReq As String
+    Public Property ArchWDRec As String
+    Public Property CoEstimates As EC_CoEstimates()
+    Public Property CDLandCons As String
+    Public Property CDLandReq As String
+    Public Property CDLandRec As String
+    Public Property CDMortCons As String
+    Public Property CDMortReq As String
+    Public Property CDMortRec As String
+    Public Property CDProof As String
+    Public Property CDProofReq As String
+    Public Property CDProofRec As String
+    Public Property AppDate As String
+    Public Property AppAproval As String
+    Public Property AppRevSch As String
+    Public Property AppClientPortion As String
+    Public Property AppFoldInt As String
+    Public Property AppMoney As String
+    Public Property AppMoneyDesc As String
+    Public Property AppSL20A As String
+    Public Property AppSL20B As String
+    Public Property AppSL20C As String
+    Public Property AppSL20Req As String
+    Public Property AppSL20Rec As String
+    Public Property AppSL21 As String
+    Public Property ContractorId As String
+    Public Property TA As String
+    Public Property SL21ConfAssig As String
+    Public Property SL21OnSite As String
+    Public Property WCBControl As String
+    Public Property WCCommCard As String
+    Public Property WCCompCard As String
+    Public Property WCHR7 As String
+    Public Property WCNICEIC As String
+    Public Property WCFinalInv As String
+    Public Property WCSnag As String
+    Public Property WCOtherDoc As String
+    Public Property WCDescDoc As String
+    Public Property WCCOS As String
+    Public Property WCCOMP As String
+    Public Property WCDateRec As String
+    Public Property WCOverCost As String
+    Public Property WCGrant As String
+    Public Property WCSOverCost As String
+    Public Property WCSGrant As String
+    Public Property Comments As String
+    Public Property AddedBy As String
+    Public Property ChangedBy As String
+End Class
