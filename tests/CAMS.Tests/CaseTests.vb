@@ -255,4 +255,68 @@ Public Class CaseTests
         Assert.Matches("(?m)^To: <?" & haLogin & "@example.org", sent(0))
     End Sub
 
+    <Fact>
+    Public Sub TheEstimatesAreSelectedUpdatedAssignedAndRemoved()
+        Dim ids As New List(Of String)
+        For Each name As String In {"ALPHA", "BETA", "GAMMA"}
+            ids.Add(Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", Unique(name & " ")).ToString)
+        Next
+        Dim caseId As String = AddCase("applidn", AddClient())
+        Db.Exec("insert into coestimates(caseid, contractorid, datereq) values(@p0, @p1, current_date), (@p0, @p2, current_date - 1)", caseId, CInt(ids(0)), CInt(ids(1)))
+        Dim web As WebSession = Login("admin", "admin")
+        OpenCase(web, caseId)
+        ' the second row (by company name): into the editor, then chosen for the SL21
+        web.Post("hdEvent", "selrow", "hdRowId", "1")
+        Assert.Equal(ids(1), Field(web, "ddlEst_Contractor"))
+        Assert.Equal(Day(-1), Field(web, "txtEst_Req"))
+        web.Post("hdEvent", "onest_asn")
+        Assert.Equal(ids(1), Field(web, "ddlSL21_Contractor"))
+        ' the first row becomes the third contractor's estimate
+        web.Post("hdEvent", "selrow", "hdRowId", "0")
+        web.Post("hdEvent", "onest_upd", "ddlEst_Contractor", ids(2), "txtEst_Req", Day(-3), "txtEst_Rec", Day(-2))
+        ' removing the SL21 contractor's estimate clears that choice
+        web.Post("hdEvent", "selrow", "hdRowId", "1")
+        web.Post("hdEvent", "onest_rem")
+        Assert.Equal("", Field(web, "ddlSL21_Contractor"))
+        web.Post("hdEvent", "save")
+        Assert.Equal(ids(2) & "|" & Day(-3) & "|" & Day(-2), Db.Scalar("select string_agg(contractorid || '|' || to_char(datereq, 'DD/MM/YYYY') || '|' || to_char(daterec, 'DD/MM/YYYY'), ',') from coestimates where caseid = @p0", caseId))
+    End Sub
+
+    <Fact>
+    Public Sub ThePopUpsChoicesComeBackIntoThePage()
+        Dim nin As String = AddClient()
+        Dim web As WebSession = Login("admin", "admin")
+        web.GetPage("New/frmCase.aspx")
+        Dim architect As String = Db.Scalar("insert into professionals(name, surname, profession) values('NEW', @p0, 'ARCH') returning professionalid", Unique("A")).ToString
+        Dim contractor As String = Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", Unique("NEWCO ")).ToString
+        web.Post("hdEvent", "updcontrol_clients", "hdTemp", nin)
+        Assert.Equal("SURN" & nin, Field(web, "txtApplSurname"))
+        web.Post("hdEvent", "updcontrol_ddlArch_Arch", "hdTemp", architect)
+        Assert.Equal(architect, Field(web, "ddlArch_Arch"))
+        web.Post("hdEvent", "updcontrol_EST_Contractor", "hdTemp", contractor)
+        Assert.Equal(contractor, Field(web, "ddlEst_Contractor"))
+        web.Post("hdEvent", "updcontrol_SL21_Contractor", "hdTemp", contractor)
+        Assert.Equal(contractor, Field(web, "ddlSL21_Contractor"))
+        web.Post("hdEvent", "cancel")
+        Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
+    End Sub
+
+    <Fact>
+    Public Sub TheSectionRightsComeFromTheSecurityRows()
+        Dim ao As String = Unique("o")
+        Db.AddUser(ao, "pw", "AO")
+        Dim caseId As String = AddCase("applidn", AddClient())
+        Const ARCHITECT As String = "(select controlid from controls where controlname = 'pnlArchitect')"
+        Db.Exec("delete from controlaccess where accessgroup = 'AO' and controlid = " & ARCHITECT)
+        Try
+            Dim web As WebSession = Login(ao)
+            OpenCase(web, caseId)
+            Assert.Equal("10111111", Field(web, "hdAccess"))
+            Assert.True(IsDisabled(web, "ddlArch_Arch"))
+            Assert.False(IsDisabled(web, "ddlEst_Contractor"))
+        Finally
+            Db.Exec("insert into controlaccess(controlid, accessgroup) select " & ARCHITECT & ", 'AO'")
+        End Try
+    End Sub
+
 End Class
