@@ -98,17 +98,20 @@ Partial Public Class CC_Case
                 params.Add("@p" & i)
             Next
             If caseId = "" Then params(0) = "default"
-            sql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", params) & ")"
+            sql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", params) & ") returning caseid"
             nAdded += 1
         Else
             Dim sets As New List(Of String)
             For i As Integer = 1 To ImportColumns.Length - 1
                 sets.Add(ImportColumns(i) & " = @p" & i)
             Next
-            sql = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where caseid = @p0"
+            sql = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where caseid = @p0 returning caseid"
             nUpdated += 1
         End If
-        dataBase.CreateCommand(oConn, sql, values).ExecuteNonQuery()
+        caseId = dataBase.CreateCommand(oConn, sql, values).ExecuteScalar().ToString
+        ' The stage follows the milestone dates, as the case page derives it (CC_Case.GetStage).
+        dataBase.CreateCommand(oConn, "update cases set stage = case when wccomp is not null then 'COMP' when wccos is not null then 'COS' when sl21onsite is not null then 'OS' " &
+            "when appsl21 is not null then 'SL21' when appaproval is not null then 'APQ' when appdate is not null then 'APP' when ogccontact is not null or ogcvisited is not null then 'OG' else 'PRELIM' end where caseid = @p0", caseId).ExecuteNonQuery()
         Return True
     End Function
 

@@ -35,7 +35,7 @@ Public Class SpreadsheetTests
         Assert.Equal("XA900001A|Newsome|Mrs|" & ha & "|X9|DFG|XA9 Builders|2024-02-01|2500.50|N|admin",
                      Db.Scalar("select c.applidn || '|' || cl.surname || '|' || t.description || '|' || c.ha || '|' || c.grantofficeid || '|' || c.granttypeid || '|' || co.companyname || '|' || c.appdate || '|' || c.wcovercost || '|' || c.status || '|' || c.addedby from cases c join clients cl on cl.applidn = c.applidn join titles t on t.idsequence = cl.title join contractors co on co.contractorid = c.contractorid where c.caseid = 'XA9001'"))
         ' The completion-paid date closes the updated case, whatever status the sheet gives.
-        Assert.Equal("CL|2024-03-20|Imported update|admin", Db.Scalar("select status || '|' || wccomp || '|' || comments || '|' || changedby from cases where caseid = 'XA9002'"))
+        Assert.Equal("CL|COMP|2024-03-20|Imported update|admin", Db.Scalar("select status || '|' || stage || '|' || wccomp || '|' || comments || '|' || changedby from cases where caseid = 'XA9002'"))
         Assert.Equal(0L, Db.Scalar("select count(*) from cases where caseid = 'XA9003'"))
     End Sub
 
