@@ -162,10 +162,10 @@ Public Class frmPrintSClient
             ' sheet opens in Excel. Cells 13 and 14 must stay the same columns as the headers set
             ' in Page_Load.
             e.Item.Cells(2).Text = "&nbsp;" & Server.HtmlEncode(Convert.ToString(dtr("APPLIDN")))
-            ' Example: 1234.5 shows as "1,234.50". Because "#" digits are optional, 0.5 shows as
-            ' ".50" with no leading zero.
-            e.Item.Cells(13).Text = String.Format("{0:#,###.00}", dtr("MOREAMOUNT"))
-            e.Item.Cells(14).Text = String.Format("{0:#,###.00}", dtr("LESSAMOUNT"))
+            ' Example: 1234.5 shows as "£1,234.50". Because "#" digits are optional, 0.5 shows as
+            ' "£.50" with no leading zero.
+            e.Item.Cells(13).Text = strSymbol + String.Format("{0:#,###.00}", dtr("MOREAMOUNT"))
+            e.Item.Cells(14).Text = strSymbol + String.Format("{0:#,###.00}", dtr("LESSAMOUNT"))
         End If
     End Sub
 

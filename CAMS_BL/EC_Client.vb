@@ -1,0 +1,46 @@
+''' <summary>A client (key = ApplIDN, the applicant NI number). Every field is text: Y/N flags, dates as dd/MM/yyyy.</summary>
+Public Class EC_Client
+    Public Property ApplIDN As String
+    Public Property Title As String
+    Public Property Surname As String
+    Public Property Name As String
+    Public Property Gender As String
+    Public Property Ethnicity As String
+    Public Property Religion As String
+    Public Property MaritalStatus As String
+    Public Property Address As String
+    Public Property Postcode As String
+    Public Property PartIDN As String
+    Public Property Mobile As String
+    Public Property Telephone As String
+    Public Property Email As String
+    Public Property ApplDOB As String
+    Public Property PartDOB As String
+    Public Property Pension As String
+    Public Property PensionCredit As String
+    Public Property OccupPension As String
+    Public Property IncomeSupport As String
+    Public Property OtherIncome As String
+    Public Property Savings As String
+    Public Property SavingAmount As String
+    Public Property ProfessionalID As String
+    Public Property AgeProperty As String
+    Public Property PropertyType As String
+    Public Property Tenure As String
+    Public Property Mortgage As String
+    Public Property LoftInsulation As String
+    Public Property OtherOccupants As String
+    Public Property NameDeed As String
+    Public Property WhereHeld As String
+    Public Property ProveTitle As String
+    Public Property MortConsent As String
+    Public Property LandConsent As String
+    Public Property TenancyAgree As String
+    Public Property DeedOrganized As String
+    Public Property ContactName1 As String
+    Public Property ContactName2 As String
+    Public Property ContactName3 As String
+    Public Property Comments As String
+    Public Property AddedBy As String
+    Public Property ChangedBy As String
+End Class
