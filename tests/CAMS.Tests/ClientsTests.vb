@@ -27,27 +27,6 @@ Public Class ClientsTests
         Return Regex.Matches(web.Html, "fnSelRow\(\d").Count
     End Function
 
-    ''' <summary>
-    ''' WebSession.Post for the client search, whose view state (up to 100 rows) outgrows the 65520 characters
-    ''' Mono's FormUrlEncodedContent takes in one value: the same post, encoded here, through the session's client.
-    ''' </summary>
-    Private Shared Function PostSearch(ByVal web As WebSession, ByVal ParamArray pairs() As String) As String
-        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
-        For i As Integer = 0 To pairs.Length - 2 Step 2
-            fields(pairs(i)) = pairs(i + 1)
-        Next
-        Dim body As New List(Of String)
-        For Each f As KeyValuePair(Of String, String) In fields
-            body.Add(System.Web.HttpUtility.UrlEncode(f.Key) & "=" & System.Web.HttpUtility.UrlEncode(f.Value))
-        Next
-        Dim action As String = System.Web.HttpUtility.HtmlDecode(Regex.Match(web.Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
-        Dim client As System.Net.Http.HttpClient = CType(GetType(WebSession).GetField("_client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(web), System.Net.Http.HttpClient)
-        Dim resp As System.Net.Http.HttpResponseMessage = client.PostAsync(New Uri(web.Url, action), New System.Net.Http.StringContent(String.Join("&", body), Text.Encoding.UTF8, "application/x-www-form-urlencoded")).Result
-        web.Url = resp.RequestMessage.RequestUri
-        web.Html = resp.Content.ReadAsStringAsync().Result
-        Return web.Html
-    End Function
-
     <Fact>
     Public Sub ANewClientIsSavedAndOpensAgainWithEveryField()
         Dim t As String = Tag()
@@ -184,7 +163,7 @@ Public Class ClientsTests
         Db.Exec("update clients set pension = 'Y', savings = 'M', savingamount = 2500 where applidn = @p0", "SB" & t)
         AddClient("SX" & t, "OTHER" & t)
         web.GetPage("Search/frmSClient.aspx")
-        Return PostSearch(web, "txtSurname", "srch" & t, "txtRecordsPerPage", "2", "btnSearch", "Search")
+        Return web.Post("txtSurname", "srch" & t, "txtRecordsPerPage", "2", "btnSearch", "Search")
     End Function
 
     <Fact>
@@ -197,24 +176,24 @@ Public Class ClientsTests
         Assert.Equal(2, Rows(web))
         Assert.Contains("SRCH" & t & "A", web.Html)
         Assert.Contains("£2,500.00", web.Html)
-        PostSearch(web, "__EVENTTARGET", "PagingBar1", "__EVENTARGUMENT", "2")
+        web.Post("__EVENTTARGET", "PagingBar1", "__EVENTARGUMENT", "2")
         Assert.Equal(1, Rows(web))
         Assert.Contains("SRCH" & t & "C", web.Html)
         Assert.DoesNotContain("SRCH" & t & "A", web.Html)
 
         Db.Exec("update clients set appldob = current_date - 365 * 81 where applidn = @p0", "SA" & t)
         Db.Exec("insert into cases(applidn, ogcvisited) values(@p0, '2020-03-15')", "SC" & t)
-        PostSearch(web, "OYThan", "rbOlder", "txtAppAge", "79", "btnSearch", "Search")
+        web.Post("OYThan", "rbOlder", "txtAppAge", "79", "btnSearch", "Search")
         Assert.Equal("1", web.Text("lblTotalRecords"))
         Assert.Contains("SRCH" & t & "A", web.Html)
-        PostSearch(web, "OYThan", "", "txtAppAge", "", "txtFchVisitedIni", "01/03/2020", "txtFchVisitedFin", "31/03/2020", "btnSearch", "Search")
+        web.Post("OYThan", "", "txtAppAge", "", "txtFchVisitedIni", "01/03/2020", "txtFchVisitedFin", "31/03/2020", "btnSearch", "Search")
         Assert.Equal("1", web.Text("lblTotalRecords"))
         Assert.Contains("SRCH" & t & "C", web.Html)
-        PostSearch(web, "txtFchVisitedIni", "", "txtFchVisitedFin", "", "chkWPension", "on", "btnSearch", "Search")
+        web.Post("txtFchVisitedIni", "", "txtFchVisitedFin", "", "chkWPension", "on", "btnSearch", "Search")
         Assert.Equal("1", web.Text("lblTotalRecords"))
         Assert.Contains("SRCH" & t & "B", web.Html)
         web.GetPage("Search/frmSClient.aspx")
-        PostSearch(web, "txtSurname", "SRCH" & t, "Saving", "rbLess", "txtMoreLessThan", "3000", "btnSearch", "Search")
+        web.Post("txtSurname", "SRCH" & t, "Saving", "rbLess", "txtMoreLessThan", "3000", "btnSearch", "Search")
         Assert.Contains("No clients found", web.Html)
         Assert.DoesNotContain("id=""dgResults""", web.Html)
     End Sub
@@ -224,19 +203,19 @@ Public Class ClientsTests
         Dim t As String = Tag()
         Dim web As WebSession = Admin()
         SearchThree(web, t)
-        PostSearch(web, "hdEvent", "selrow", "hdRowId", "1")
+        web.Post("hdEvent", "selrow", "hdRowId", "1")
         Assert.Equal("SB" & t, Field(web, "hdItemID"))
         Assert.Contains("PAGE_GRID_ITEM_SELECTED", web.Html)
-        PostSearch(web, "hdEvent", "openclient")
+        web.Post("hdEvent", "openclient")
         Assert.Contains("/CAMS/New/frmClients.aspx", web.Url.AbsolutePath)
         Assert.Equal("SRCH" & t & "B", Field(web, "txtSurname"))
 
         web.GetPage("Search/frmSClient.aspx?event=popup")
-        PostSearch(web, "txtSurname", "SRCH" & t & "A", "btnSearch", "Search")
+        web.Post("txtSurname", "SRCH" & t & "A", "btnSearch", "Search")
         Assert.Contains("fnSetClient('SA" & t & "')", web.Html)
         Assert.Equal(0, Rows(web))
         Assert.DoesNotContain("id=""btnOpen""", web.Html)
-        Assert.Contains("window.close()", PostSearch(web, "hdEvent", "cancel"))
+        Assert.Contains("window.close()", web.Post("hdEvent", "cancel"))
     End Sub
 
     <Fact>

@@ -32,8 +32,12 @@ Public Class WebSession
         Next
         Dim action As Match = Regex.Match(Html, "<form[^>]*action=""([^""]*)""", RegexOptions.IgnoreCase)
         Dim target As New Uri(Url, HttpUtility.HtmlDecode(If(action.Success, action.Groups(1).Value, Url.ToString)))
+        Dim body As New List(Of String)
+        For Each f As KeyValuePair(Of String, String) In fields
+            body.Add(HttpUtility.UrlEncode(f.Key) & "=" & HttpUtility.UrlEncode(f.Value))
+        Next
         Dim msg As New HttpRequestMessage(HttpMethod.Post, target)
-        msg.Content = New FormUrlEncodedContent(fields)
+        msg.Content = New StringContent(String.Join("&", body), System.Text.Encoding.UTF8, "application/x-www-form-urlencoded")
         Return Send(msg)
     End Function
 
