@@ -11,13 +11,9 @@ function fnCancel() { fnPost('cancel'); }
 function fnBringClient() { fnPost('bring_client'); }
 function fnSelRow(i) { $('hdRowId').value = i; fnPost('selrow'); }
 function fnNum(id) { var n = parseFloat($(id).value); return isNaN(n) ? 0 : n; }
-// pop-ups: the picker page hands the chosen id back through the opener's fnSetClient/fnSetProfessional/fnSetContractor
+// pop-ups (client search, professionals, contractors) put the chosen id in hdTemp and post their updcontrol event
 function fnPopup(page) { window.open(page + '?event=popup', 'popup', 'width=800,height=600,scrollbars=yes,resizable=yes'); }
 function fnOpenContractors(btn) { $('hdbtnOpenContratorID').value = btn; fnPopup('../Maintenance/frmContractors.aspx'); }
-function fnSetFromPopup(id, evt) { $('hdTemp').value = id; fnPost(evt); }
-function fnSetClient(id) { fnSetFromPopup(id, 'updcontrol_clients'); }
-function fnSetProfessional(id) { fnSetFromPopup(id, 'updcontrol_ddlArch_Arch'); }
-function fnSetContractor(id) { fnSetFromPopup(id, $('hdbtnOpenContratorID').value == 'btnSL21_Contractor' ? 'updcontrol_SL21_Contractor' : 'updcontrol_EST_Contractor'); }
 // calendar and erase images sit next to the date box of the same name (imgX_Cal / imgX_Era -> txtX)
 function fnDateBox(img) { return $(img.id.replace(/^img/, 'txt').replace(/_(Cal|Era)$/, '')); }
 function fnCal(img) {

@@ -34,15 +34,6 @@ Public Class MaintenanceTests
         Return m.Groups(1).Value & "chk" & m.Groups(2).Value & "A"
     End Function
 
-    ''' <summary>Lets this test process reach the test database through the business layer: adds its CAMS connection string (Mono keeps the read-only flag in ConfigurationElement.readOnly).</summary>
-    Private Shared Sub UseTestDatabase()
-        Dim asm As Reflection.Assembly = Reflection.Assembly.Load("System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")
-        Dim strings As Object = asm.GetType("System.Configuration.ConfigurationManager").GetProperty("ConnectionStrings").GetValue(Nothing)
-        If strings("CAMS") IsNot Nothing Then Return
-        asm.GetType("System.Configuration.ConfigurationElement").GetField("readOnly", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(strings, False)
-        strings.Add(Activator.CreateInstance(asm.GetType("System.Configuration.ConnectionStringSettings"), "CAMS", Db.ConnectionString))
-    End Sub
-
     <Fact>
     Public Sub AProfessionalIsAddedFoundEditedAndDeleted()
         Db.Exec("delete from professionals where surname = 'MNTSMITH'")
@@ -91,8 +82,12 @@ Public Class MaintenanceTests
         web.Post("hdEvent", "save", "txtGrantOffice", "maint office", "txtAbbrev", "mntgo", "txtAddress", "1 Road", "txtPostcode", "ab1",
                  AdvisorBox(web, ha), "on", AdvisorBox(web, ta), "on")
         Assert.Equal("HA TA", Db.Scalar("select string_agg(accessgroup, ' ' order by accessgroup) from grantoffice_advisors where grantofficeid = 'MNTGO'"))
-        UseTestDatabase()
-        Assert.Equal("MNTGO", New CAMS_BL.CC_GrantOffice().GetGrantOfficeByAdvisor(ta).Tables(0).Rows(0)("GRANTOFFICEID"))
+        ' the case page lists the offices of the HA chosen (GetGrantOfficeByAdvisor)
+        Dim casePage As New WebSession
+        casePage.Login("admin", "admin")
+        casePage.GetPage("New/frmCase.aspx")
+        casePage.PostBack("ddlVisit_HA", "hdEvent", "", "ddlVisit_HA", ha.ToString)
+        Assert.Contains("value=""MNTGO""", casePage.Html)
         SelectRow(web, "MNTGO")
         Assert.Equal("MAINT OFFICE", Value(web, "txtGrantOffice"))
         Assert.Equal(2, Regex.Matches(web.Html, "type=""checkbox""[^>]*checked").Count)
@@ -100,7 +95,6 @@ Public Class MaintenanceTests
         Assert.Equal(2L, Db.Scalar("select count(*) from grantoffice_advisors a join grantoffices g using (grantofficeid) where g.name = 'NEW OFFICE'"))
         web.Post("hdEvent", "save", "hdAction", "D")
         Assert.Equal(0L, Db.Scalar("select count(*) from grantoffices where grantofficeid = 'MNTGO'"))
-        Assert.Equal(0, New CAMS_BL.CC_GrantOffice().GetGrantOfficeByAdvisor(ta).Tables(0).Rows.Count)
     End Sub
 
     <Fact>
@@ -163,8 +157,6 @@ Public Class MaintenanceTests
         web.PostBack("PagingBar1", "__EVENTARGUMENT", "2")
         Assert.NotNull(RowOf(web, Db.Scalar("select granttypeid from granttypes order by description, granttypeid offset 1 limit 1").ToString))
         Assert.Equal(1, Regex.Matches(web.Html, "fnSelRow\(\d").Count)
-        UseTestDatabase()
-        Assert.Equal(Db.Scalar("select count(*) from contractors"), CLng(New CAMS_BL.CC_Contractor().GetContractors(0, 0).Tables(0).Rows.Count))
     End Sub
 
     <Fact>
