@@ -1,0 +1,67 @@
+Partial Public Class CC_Case
+
+#Region "Case searches"
+
+    ''' <summary>True when a case with the id exists (ids compare without regard to case).</summary>
+    Public Function CaseExists(ByVal prmCaseId As String) As Boolean
+        Return Convert.ToInt32(dataBase.Scalar("select count(*) from cases where upper(caseid) = upper(@p0)", prmCaseId)) > 0
+    End Function
+
+    ''' <summary>
+    ''' One page (1-based) of the cases matching every criterion given; an empty criterion is not
+    ''' applied. Page and size 0 return all rows. Ref. num, surname, address and postcode match any
+    ''' part of the value; with prmSimRefNum / prmSimGT "Y" the simultaneous reference number /
+    ''' grant type of the case is searched instead of its own. prmIsFromMyCases "Y" tells that the
+    ''' call lists a user's cases: the user is then given as prmHA or prmTA like any other criterion.
+    ''' Every row carries record_count, the number of matching rows over all pages, as a decimal:
+    ''' the pages divide it by the page size and round the quotient with Decimal.Round.
+    ''' </summary>
+    Public Function GetCases(ByVal prmPage As Integer, ByVal prmRecordsPerPage As Integer, ByVal prmIsFromMyCases As String, _
+                             ByVal prmCaseId As String, ByVal prmRefNum As String, ByVal prmSimRefNum As String, _
+                             ByVal prmGT As String, ByVal prmSimGT As String, ByVal prmSurname As String, _
+                             ByVal prmAddress As String, ByVal prmPostcode As String, ByVal prmStatus As String, _
+                             ByVal prmGO As String, ByVal prmStage As String, ByVal prmHA As String, _
+                             ByVal prmTA As String, ByVal prmContractor As String) As DataSet
+        Dim values As New List(Of Object)
+        Dim strWhere As New System.Text.StringBuilder(" where 1 = 1")
+
+        If prmCaseId <> "" Then AddCriterion(strWhere, values, "upper(c.caseid) = upper(@p{0})", prmCaseId)
+        If prmRefNum <> "" Then AddCriterion(strWhere, values, If(prmSimRefNum = "Y", "c.ogsrefnum", "c.ogrefnum") & " ilike '%' || @p{0} || '%'", prmRefNum)
+        If prmGT <> "" Then AddCriterion(strWhere, values, If(prmSimGT = "Y", "c.ogsgranttypeid", "c.granttypeid") & " = @p{0}", prmGT)
+        If prmSurname <> "" Then AddCriterion(strWhere, values, "cl.surname ilike '%' || @p{0} || '%'", prmSurname)
+        If prmAddress <> "" Then AddCriterion(strWhere, values, "cl.address ilike '%' || @p{0} || '%'", prmAddress)
+        If prmPostcode <> "" Then AddCriterion(strWhere, values, "cl.postcode ilike '%' || @p{0} || '%'", prmPostcode)
+        If prmStatus <> "" Then AddCriterion(strWhere, values, "c.status = @p{0}", prmStatus)
+        If prmGO <> "" Then AddCriterion(strWhere, values, "c.grantofficeid = @p{0}", prmGO)
+        If prmStage <> "" Then AddCriterion(strWhere, values, "c.stage = @p{0}", prmStage)
+        If prmHA <> "" Then AddCriterion(strWhere, values, "c.ha = @p{0}", Convert.ToInt32(prmHA))
+        If prmTA <> "" Then AddCriterion(strWhere, values, "c.ta = @p{0}", Convert.ToInt32(prmTA))
+        If prmContractor <> "" Then AddCriterion(strWhere, values, "c.contractorid = @p{0}", Convert.ToInt32(prmContractor))
+
+        Dim strSql As String = "select c.caseid, cl.surname, cl.name, cl.address, cl.postcode, s.status, c.stage, c.granttypeid, " & _
+            "g.name as grantoffice, ha.fullname as haname, ta.fullname as taname, co.companyname as contractor, " & _
+            "(count(*) over ())::numeric as record_count " & _
+            "from cases c join casestatus s on s.idsequence = c.status " & _
+            "left join clients cl on cl.applidn = c.applidn " & _
+            "left join grantoffices g on g.grantofficeid = c.grantofficeid " & _
+            "left join users ha on ha.userid = c.ha " & _
+            "left join users ta on ta.userid = c.ta " & _
+            "left join contractors co on co.contractorid = c.contractorid" & _
+            strWhere.ToString & " order by c.caseid"
+        If prmRecordsPerPage > 0 Then
+            strSql &= String.Format(" limit @p{0} offset @p{1}", values.Count, values.Count + 1)
+            values.Add(prmRecordsPerPage)
+            values.Add((Math.Max(prmPage, 1) - 1) * prmRecordsPerPage)
+        End If
+
+        Return dataBase.Fill(Nothing, "CASES", strSql, values.ToArray)
+    End Function
+
+    Private Sub AddCriterion(ByVal strWhere As System.Text.StringBuilder, ByVal values As List(Of Object), ByVal strCondition As String, ByVal value As Object)
+        strWhere.Append(" and ").Append(String.Format(strCondition, values.Count))
+        values.Add(value)
+    End Sub
+
+#End Region
+
+End Class
