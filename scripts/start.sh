@@ -43,6 +43,7 @@ http {
   fastcgi_temp_path $RUN;
   server {
     listen 127.0.0.1:$PORT;
+    charset utf-8;
     location / {
       include /etc/nginx/fastcgi_params;
       fastcgi_param PATH_INFO "";
