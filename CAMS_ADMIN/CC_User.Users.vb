@@ -76,16 +76,7 @@ Partial Public Class CC_User
 
     ''' <summary>Deletes the user; refused (False) when no such user or while a case or grant office refers to the user.</summary>
     Public Function DeleteUser(ByVal oUser As EC_User, ByRef strMessage As String) As Boolean
-        Try
-            If dataBase.Execute("delete from users where userid = @p0", oUser.UserID) = 0 Then
-                strMessage = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            strMessage = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from users where userid = @p0", strMessage, oUser.UserID)
     End Function
 
 #End Region

@@ -98,17 +98,7 @@ Partial Public Class CC_Client
 
     ''' <summary>Deletes the client. strError: NOEXISTS, or the error (e.g. the client has cases).</summary>
     Public Function DeleteClient(ByVal prmClient As EC_Client, ByRef strError As String) As Boolean
-        Try
-            If dataBase.Execute("delete from clients where applidn = @p0", prmClient.ApplIDN) = 0 Then
-                strError = "NOEXISTS"
-                Return False
-            End If
-            strError = String.Empty
-            Return True
-        Catch ex As Exception
-            strError = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from clients where applidn = @p0", strError, prmClient.ApplIDN)
     End Function
 
     ''' <summary>

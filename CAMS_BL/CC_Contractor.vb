@@ -67,35 +67,17 @@ Public Class CC_Contractor
 
     ''' <summary>Updates the contractor; sErrorID is "NOEXISTS" when it is gone.</summary>
     Public Function UpdateContractor(ByVal prmContractor As EC_Contractor, ByRef sErrorID As String) As Boolean
-        Try
-            With prmContractor
-                If dataBase.Execute("update contractors set companyname = @p1, contactname = @p2, address = @p3, postcode = @p4, telephone = @p5, mobile = @p6, fax = @p7, email = @p8," &
-                    " location = nullif(@p9, ''), warrantyid = nullif(@p10, ''), vatreg = @p11, vatnumber = @p12, valuework = nullif(@p13, '')::numeric, changedby = @p14, datechanged = now() where contractorid = @p0",
-                    .ContractorId, If(.CompanyName, ""), If(.ContactName, ""), If(.Address, ""), If(.Postcode, ""), If(.Telephone, ""), If(.Mobile, ""), If(.Fax, ""), If(.Email, ""),
-                    If(.Location, ""), If(.WarrantyID, ""), If(.VATReg, "N"), If(.VATNumber, ""), If(.ValueWork, ""), .ChangedBy) = 0 Then
-                    sErrorID = "NOEXISTS"
-                    Return False
-                End If
-            End With
-            Return True
-        Catch ex As Exception
-            sErrorID = ex.Message
-            Return False
-        End Try
+        With prmContractor
+            Return dataBase.ExecuteOnRecord("update contractors set companyname = @p1, contactname = @p2, address = @p3, postcode = @p4, telephone = @p5, mobile = @p6, fax = @p7, email = @p8," &
+                " location = nullif(@p9, ''), warrantyid = nullif(@p10, ''), vatreg = @p11, vatnumber = @p12, valuework = nullif(@p13, '')::numeric, changedby = @p14, datechanged = now() where contractorid = @p0",
+                sErrorID, .ContractorId, If(.CompanyName, ""), If(.ContactName, ""), If(.Address, ""), If(.Postcode, ""), If(.Telephone, ""), If(.Mobile, ""), If(.Fax, ""), If(.Email, ""),
+                If(.Location, ""), If(.WarrantyID, ""), If(.VATReg, "N"), If(.VATNumber, ""), If(.ValueWork, ""), .ChangedBy)
+        End With
     End Function
 
     ''' <summary>Deletes the contractor; sErrorID is "NOEXISTS" when it is gone.</summary>
     Public Function DeleteContractor(ByVal prmContractor As EC_Contractor, ByRef sErrorID As String) As Boolean
-        Try
-            If dataBase.Execute("delete from contractors where contractorid = @p0", prmContractor.ContractorId) = 0 Then
-                sErrorID = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            sErrorID = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from contractors where contractorid = @p0", sErrorID, prmContractor.ContractorId)
     End Function
 
 End Class

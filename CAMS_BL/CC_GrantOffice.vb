@@ -59,16 +59,7 @@ Partial Public Class CC_GrantOffice
 
     ''' <summary>Deletes the grant office (and its advisors); sError is "NOEXISTS" when it is gone.</summary>
     Public Function DeleteGrantOffice(ByVal prmGrantOffice As EC_GrantOffice, ByRef sError As String) As Boolean
-        Try
-            If dataBase.Execute("delete from grantoffices where grantofficeid = @p0", prmGrantOffice.GrantOfficeID) = 0 Then
-                sError = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            sError = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from grantoffices where grantofficeid = @p0", sError, prmGrantOffice.GrantOfficeID)
     End Function
 
     ''' <summary>Runs the insert or update of the office, then stores its advisors, in one transaction.</summary>

@@ -48,33 +48,15 @@ Public Class CC_GrantType
 
     ''' <summary>Updates the grant type's description and threshold; sMessage is "NOEXISTS" when it is gone.</summary>
     Public Function UpdateGrantType(ByVal prmGrantType As EC_GrantType, ByRef sMessage As String) As Boolean
-        Try
-            With prmGrantType
-                If dataBase.Execute("update granttypes set description = @p1, threshold = coalesce(nullif(@p2, '')::integer, 0), changedby = @p3, datechanged = now() where granttypeid = @p0",
-                    .GrantTypeID, If(.Description, ""), If(.Threshold, ""), .ChangedBy) = 0 Then
-                    sMessage = "NOEXISTS"
-                    Return False
-                End If
-            End With
-            Return True
-        Catch ex As Exception
-            sMessage = ex.Message
-            Return False
-        End Try
+        With prmGrantType
+            Return dataBase.ExecuteOnRecord("update granttypes set description = @p1, threshold = coalesce(nullif(@p2, '')::integer, 0), changedby = @p3, datechanged = now() where granttypeid = @p0",
+                sMessage, .GrantTypeID, If(.Description, ""), If(.Threshold, ""), .ChangedBy)
+        End With
     End Function
 
     ''' <summary>Deletes the grant type; sMessage is "NOEXISTS" when it is gone.</summary>
     Public Function DeleteGrantType(ByVal prmGrantType As EC_GrantType, ByRef sMessage As String) As Boolean
-        Try
-            If dataBase.Execute("delete from granttypes where granttypeid = @p0", prmGrantType.GrantTypeID) = 0 Then
-                sMessage = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            sMessage = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from granttypes where granttypeid = @p0", sMessage, prmGrantType.GrantTypeID)
     End Function
 
 End Class

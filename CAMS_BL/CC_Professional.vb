@@ -62,33 +62,15 @@ Public Class CC_Professional
 
     ''' <summary>Updates the professional; sErrorID is "NOEXISTS" when it is gone.</summary>
     Public Function UpdateProfessional(ByVal prmProfessional As EC_Professional, ByRef sErrorID As String) As Boolean
-        Try
-            With prmProfessional
-                If dataBase.Execute("update professionals set surname = @p1, name = @p2, address = @p3, postcode = @p4, email = @p5, telephone = @p6, mobile = @p7, profession = nullif(@p8, ''), changedby = @p9, datechanged = now() where professionalid = @p0",
-                    .ProfessionalID, If(.Surname, ""), If(.Name, ""), If(.Address, ""), If(.Postcode, ""), If(.Email, ""), If(.Telephone, ""), If(.Mobile, ""), If(.Profession, ""), .ChangedBy) = 0 Then
-                    sErrorID = "NOEXISTS"
-                    Return False
-                End If
-            End With
-            Return True
-        Catch ex As Exception
-            sErrorID = ex.Message
-            Return False
-        End Try
+        With prmProfessional
+            Return dataBase.ExecuteOnRecord("update professionals set surname = @p1, name = @p2, address = @p3, postcode = @p4, email = @p5, telephone = @p6, mobile = @p7, profession = nullif(@p8, ''), changedby = @p9, datechanged = now() where professionalid = @p0",
+                sErrorID, .ProfessionalID, If(.Surname, ""), If(.Name, ""), If(.Address, ""), If(.Postcode, ""), If(.Email, ""), If(.Telephone, ""), If(.Mobile, ""), If(.Profession, ""), .ChangedBy)
+        End With
     End Function
 
     ''' <summary>Deletes the professional; sErrorID is "NOEXISTS" when it is gone.</summary>
     Public Function DeleteProfessional(ByVal prmProfessional As EC_Professional, ByRef sErrorID As String) As Boolean
-        Try
-            If dataBase.Execute("delete from professionals where professionalid = @p0", prmProfessional.ProfessionalID) = 0 Then
-                sErrorID = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            sErrorID = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from professionals where professionalid = @p0", sErrorID, prmProfessional.ProfessionalID)
     End Function
 
 End Class

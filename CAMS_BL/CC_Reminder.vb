@@ -13,11 +13,7 @@ Public Class CC_Reminder
 
     ''' <summary>Stores the reminder's threshold and TTTRBRT; "NOEXISTS" when there is no such reminder.</summary>
     Public Function Update(ByVal prmReminder As EC_Reminder, ByRef prmMessage As String) As Boolean
-        If dataBase.Execute("update reminders set threshold = @p1, tttrbrt = @p2, datechanged = now() where reminderid = @p0", prmReminder.ReminderID, prmReminder.Threshold, prmReminder.TTTRBRT) = 0 Then
-            prmMessage = "NOEXISTS"
-            Return False
-        End If
-        Return True
+        Return dataBase.ExecuteOnRecord("update reminders set threshold = @p1, tttrbrt = @p2, datechanged = now() where reminderid = @p0", prmMessage, prmReminder.ReminderID, prmReminder.Threshold, prmReminder.TTTRBRT)
     End Function
 
 End Class

@@ -41,6 +41,20 @@ Public Class dataBase
         End Using
     End Function
 
+    ''' <summary>
+    ''' Runs a statement on one record: False with prmMessage "NOEXISTS" when it touched no row, or with
+    ''' the error text when it failed.
+    ''' </summary>
+    Public Shared Function ExecuteOnRecord(ByVal strSql As String, ByRef prmMessage As String, ByVal ParamArray prmValues() As Object) As Boolean
+        Try
+            If Execute(strSql, prmValues) > 0 Then Return True
+            prmMessage = "NOEXISTS"
+        Catch ex As Exception
+            prmMessage = ex.Message
+        End Try
+        Return False
+    End Function
+
     Public Shared Function Scalar(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Object
         Using oConn As NpgsqlConnection = GetConnection()
             Return CreateCommand(oConn, strSql, prmValues).ExecuteScalar()
