@@ -4,11 +4,8 @@ Partial Public Class CC_User
 
     ''' <summary>One page of users (userid first) by login, which never changes, with the total in record_count; 0, 0 gives every user.</summary>
     Public Function GetUsers(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer) As DataSet
-        Dim oLimit As Object = Nothing
-        If nRecordsPerPage > 0 Then oLimit = nRecordsPerPage
-        Return dataBase.Fill(Nothing, "USERS", "select u.userid, u.surname, u.name, u.abbreviation, u.login, a.description as accessgroup, u.email, count(*) over () as record_count " &
-                             "from users u join accessgroups a on a.idsequence = u.accessgroup order by u.login limit @p0 offset @p1",
-                             oLimit, Math.Max(nPage - 1, 0) * Math.Max(nRecordsPerPage, 0))
+        Return dataBase.FillPage("USERS", "select u.userid, u.surname, u.name, u.abbreviation, u.login, a.description as accessgroup, u.email, count(*) over () as record_count " &
+                             "from users u join accessgroups a on a.idsequence = u.accessgroup order by u.login", nPage, nRecordsPerPage)
     End Function
 
     ''' <summary>The access groups (IDSEQUENCE = the group code, DESCRIPTION).</summary>

@@ -48,13 +48,7 @@ Partial Public Class CC_Case
             "left join users ta on ta.userid = c.ta " & _
             "left join contractors co on co.contractorid = c.contractorid" & _
             strWhere.ToString & " order by c.caseid"
-        If prmRecordsPerPage > 0 Then
-            strSql &= String.Format(" limit @p{0} offset @p{1}", values.Count, values.Count + 1)
-            values.Add(prmRecordsPerPage)
-            values.Add((Math.Max(prmPage, 1) - 1) * prmRecordsPerPage)
-        End If
-
-        Return dataBase.Fill(Nothing, "CASES", strSql, values.ToArray)
+        Return dataBase.FillPage("CASES", strSql, prmPage, prmRecordsPerPage, values.ToArray)
     End Function
 
     Private Sub AddCriterion(ByVal strWhere As System.Text.StringBuilder, ByVal values As List(Of Object), ByVal strCondition As String, ByVal value As Object)

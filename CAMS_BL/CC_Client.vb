@@ -153,12 +153,7 @@ Partial Public Class CC_Client
             " case when c.savings = 'M' then c.savingamount end as moreamount, case when c.savings = 'L' then c.savingamount end as lessamount," &
             " count(*) over ()::numeric as record_count from clients c left join religions r on r.idsequence = c.religion" &
             " where true" & strWhere & " order by c.surname, c.name, c.applidn"
-        If prmPage > 0 AndAlso prmRecordsPerPage > 0 Then
-            strSql &= " limit @p" & prm.Count & " offset @p" & (prm.Count + 1)
-            prm.Add(prmRecordsPerPage)
-            prm.Add((prmPage - 1) * prmRecordsPerPage)
-        End If
-        Return dataBase.Fill(Nothing, "CLIENTS", strSql, prm.ToArray)
+        Return dataBase.FillPage("CLIENTS", strSql, prmPage, prmRecordsPerPage, prm.ToArray)
     End Function
 
     Private Sub AddFilter(ByRef strWhere As String, ByVal prm As List(Of Object), ByVal strCondition As String, ByVal value As Object)

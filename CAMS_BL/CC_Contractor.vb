@@ -13,14 +13,8 @@ Public Class CC_Contractor
 
     ''' <summary>One page of contractors with record_count; page 0 or size 0 gives every row.</summary>
     Public Function GetContractors(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer) As DataSet
-        Dim nLimit As Object = Nothing
-        Dim nOffset As Integer = 0
-        If nPage > 0 AndAlso nRecordsPerPage > 0 Then
-            nLimit = nRecordsPerPage
-            nOffset = (nPage - 1) * nRecordsPerPage
-        End If
-        Return dataBase.Fill(Nothing, "CONTRACTORS", "select c.contractorid, c.companyname, c.contactname, c.telephone, c.postcode, l.description as locationdesc, c.vatreg, c.valuework, count(*) over () as record_count" &
-            " from contractors c left join locations l on l.idsequence = c.location order by c.companyname, c.contractorid limit @p0 offset @p1", nLimit, nOffset)
+        Return dataBase.FillPage("CONTRACTORS", "select c.contractorid, c.companyname, c.contactname, c.telephone, c.postcode, l.description as locationdesc, c.vatreg, c.valuework, count(*) over () as record_count" &
+            " from contractors c left join locations l on l.idsequence = c.location order by c.companyname, c.contractorid", nPage, nRecordsPerPage)
     End Function
 
     ''' <summary>The contractor with the id, or Nothing.</summary>

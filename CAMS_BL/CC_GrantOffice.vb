@@ -7,13 +7,7 @@ Partial Public Class CC_GrantOffice
 
     ''' <summary>One page of grant offices with record_count; page 0 or size 0 gives every row.</summary>
     Public Function GetGrantOffices(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer) As DataSet
-        Dim nLimit As Object = Nothing
-        Dim nOffset As Integer = 0
-        If nPage > 0 AndAlso nRecordsPerPage > 0 Then
-            nLimit = nRecordsPerPage
-            nOffset = (nPage - 1) * nRecordsPerPage
-        End If
-        Return dataBase.Fill(Nothing, "GO", "select grantofficeid, name, address, postcode, count(*) over () as record_count from grantoffices order by name, grantofficeid limit @p0 offset @p1", nLimit, nOffset)
+        Return dataBase.FillPage("GO", "select grantofficeid, name, address, postcode, count(*) over () as record_count from grantoffices order by name, grantofficeid", nPage, nRecordsPerPage)
     End Function
 
     ''' <summary>The grant office with the abbreviation and its advisors, or Nothing.</summary>

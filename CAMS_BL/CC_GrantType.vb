@@ -3,13 +3,7 @@ Public Class CC_GrantType
 
     ''' <summary>One page of grant types with record_count; page 0 or size 0 gives every row.</summary>
     Public Function GetGrantTypes(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer) As DataSet
-        Dim nLimit As Object = Nothing
-        Dim nOffset As Integer = 0
-        If nPage > 0 AndAlso nRecordsPerPage > 0 Then
-            nLimit = nRecordsPerPage
-            nOffset = (nPage - 1) * nRecordsPerPage
-        End If
-        Return dataBase.Fill(Nothing, "GRANTTYPES", "select granttypeid, description, threshold, count(*) over () as record_count from granttypes order by description, granttypeid limit @p0 offset @p1", nLimit, nOffset)
+        Return dataBase.FillPage("GRANTTYPES", "select granttypeid, description, threshold, count(*) over () as record_count from granttypes order by description, granttypeid", nPage, nRecordsPerPage)
     End Function
 
     ''' <summary>The grant type with the abbreviation, or Nothing.</summary>

@@ -13,16 +13,10 @@ Public Class CC_Professional
     ''' every row. A profession other than "" lists only that profession.
     ''' </summary>
     Public Function GetProfessionals(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer, ByVal prmProfession As String) As DataSet
-        Dim nLimit As Object = Nothing
-        Dim nOffset As Integer = 0
-        If nPage > 0 AndAlso nRecordsPerPage > 0 Then
-            nLimit = nRecordsPerPage
-            nOffset = (nPage - 1) * nRecordsPerPage
-        End If
-        Return dataBase.Fill(Nothing, "PROFESSIONALS", "select p.professionalid, p.surname, p.name, p.fullname, p.profession, f.description as professiondesc, p.telephone, p.mobile, p.email, count(*) over () as record_count" &
+        Return dataBase.FillPage("PROFESSIONALS", "select p.professionalid, p.surname, p.name, p.fullname, p.profession, f.description as professiondesc, p.telephone, p.mobile, p.email, count(*) over () as record_count" &
             " from professionals p left join professions f on f.idsequence = p.profession" &
-            " where @p0 = '' or upper(p.profession) = upper(@p0) order by p.surname, p.name, p.professionalid limit @p1 offset @p2",
-            If(prmProfession, ""), nLimit, nOffset)
+            " where @p0 = '' or upper(p.profession) = upper(@p0) order by p.surname, p.name, p.professionalid",
+            nPage, nRecordsPerPage, If(prmProfession, ""))
     End Function
 
     ''' <summary>The professional with the id, or Nothing.</summary>

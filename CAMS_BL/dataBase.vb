@@ -35,6 +35,22 @@ Public Class dataBase
         Return ds
     End Function
 
+    ''' <summary>
+    ''' Fills a table with one page (1-based, nRecordsPerPage rows) of the query's rows; page 0 or size 0
+    ''' gives every row. The query's own values are @p0 ...; the page's limit and offset follow them.
+    ''' </summary>
+    Public Shared Function FillPage(ByVal prmTable As String, ByVal strSql As String, ByVal nPage As Integer, ByVal nRecordsPerPage As Integer, ByVal ParamArray prmValues() As Object) As DataSet
+        Dim values As New List(Of Object)(prmValues)
+        If nPage > 0 AndAlso nRecordsPerPage > 0 Then
+            values.Add(nRecordsPerPage)
+            values.Add((nPage - 1) * nRecordsPerPage)
+        Else
+            values.Add(Nothing)
+            values.Add(0)
+        End If
+        Return Fill(Nothing, prmTable, strSql & " limit @p" & prmValues.Length & " offset @p" & (prmValues.Length + 1), values.ToArray)
+    End Function
+
     Public Shared Function Execute(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Integer
         Using oConn As NpgsqlConnection = GetConnection()
             Return CreateCommand(oConn, strSql, prmValues).ExecuteNonQuery()
