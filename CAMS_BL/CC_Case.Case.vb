@@ -198,7 +198,7 @@ Partial Public Class CC_Case
     ''' TTTRBRT weeks (REMINDERID, DESCRIPTION, TARGET).
     ''' </summary>
     Public Function GetRemindersByCase(ByVal prmCaseId As String) As DataSet
-        Return dataBase.Fill(Nothing, "REMINDERS", "select reminderid, description, to_char(target, 'DD/MM/YYYY') as target from case_targets where caseid = @p0 and actual is null and target <= current_date + 7 * tttrbrt order by reminderid", prmCaseId.Trim)
+        Return dataBase.Fill(Nothing, "REMINDERS", "select reminderid, description, to_char(target, 'DD/MM/YYYY') as target from case_targets where caseid = @p0 and raised order by reminderid", prmCaseId.Trim)
     End Function
 
 #End Region

@@ -306,7 +306,8 @@ create table if not exists batchlog (
 
 -- Case targets: a schedule date given is the target itself; otherwise the start date plus the weeks of
 -- reminder 1 (visit) or 3 (SL21), or the months of the longer grant type threshold (application, completion).
--- No start date, no target. case_targets lists the four milestones of every case with their actual dates.
+-- No start date, no target. case_targets lists the four milestones of every case with their actual dates;
+-- a milestone's reminder is raised while it is not done and its target is past or within its TTTRBRT weeks.
 create or replace function gt_months(gt varchar, sgt varchar) returns integer language sql stable as
   $$ select coalesce(max(threshold), 0)::integer from granttypes where granttypeid in (gt, sgt) $$;
 create or replace function reminder_weeks(id integer) returns integer language sql stable as
@@ -320,7 +321,8 @@ create or replace function sl21_target(approval date, revsch date) returns date 
 create or replace function comp_target(approval date, gt varchar, sgt varchar) returns date language sql stable as
   $$ select case when approval is not null then (approval + make_interval(months => gt_months(gt, sgt)))::date end $$;
 create or replace view case_targets as
-  select c.caseid, r.reminderid, r.description, t.target, t.actual, r.tttrbrt
+  select c.caseid, r.reminderid, r.description, t.target, t.actual, r.tttrbrt,
+    t.actual is null and t.target <= current_date + 7 * r.tttrbrt as raised
   from cases c
   cross join lateral (values
     (1, visit_target(c.ogccontact, c.ogrefsche), c.ogcvisited),
@@ -338,7 +340,7 @@ begin
   with s as (
     select c.caseid,
       case when bool_or(t.actual is null and t.target < current_date) then 'IA'
-           when bool_or(t.actual is null and t.target - 7 * t.tttrbrt <= current_date) then 'A'
+           when bool_or(t.raised) then 'A'
            else 'N' end as status
     from cases c join case_targets t on t.caseid = c.caseid
     where c.reminder = '1' and c.status not in ('CL', 'CA')
