@@ -4,12 +4,6 @@ Public Class ClientsTests
         Return Guid.NewGuid().ToString("N").Substring(0, 8).ToUpper
     End Function
 
-    Private Shared Function Admin() As WebSession
-        Dim web As New WebSession
-        web.Login("admin", "admin")
-        Return web
-    End Function
-
     Private Shared Sub AddClient(ByVal ni As String, ByVal surname As String, Optional ByVal address As String = "1 TEST ROAD")
         Db.Exec("insert into clients(applidn, surname, name, address) values(@p0, @p1, 'ANN', @p2)", ni, surname, address)
     End Sub
@@ -31,7 +25,7 @@ Public Class ClientsTests
     Public Sub ANewClientIsSavedAndOpensAgainWithEveryField()
         Dim t As String = Tag()
         Dim ot As Integer = CInt(Db.Scalar("insert into professionals(surname, name, profession, address, postcode, email, telephone) values(@p0, 'OT', 'OT', '9 CARE ST', 'OT1 1AA', 'ot@x.org', '0111') returning professionalid", "OT" & t))
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx")
         Dim generated As String = Field(web, "txtAppNINumber")
         Assert.Matches("^TMP\d{6}$", generated)
@@ -78,7 +72,7 @@ Public Class ClientsTests
     Public Sub ASameNINumberOrSameSurnameAndAddressIsRefused()
         Dim t As String = Tag()
         AddClient("ID" & t, "DUP" & t, "5 Mill Lane")
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx")
         web.Post("txtAppNINumber", "id" & t, "txtSurname", "OTHER" & t, "hdEvent", "save")
         Assert.Equal("There is a client using the same Applicant NI number", web.Text("lblMessage"))
@@ -94,7 +88,7 @@ Public Class ClientsTests
         AddClient("OLD" & t, "UPD" & t)
         AddClient("TKN" & t, "TAKEN" & t)
         Dim caseId As String = Db.Scalar("insert into cases(applidn) values(@p0) returning caseid", "OLD" & t).ToString
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx?action=u&clientid=OLD" & t)
         Assert.Equal("UPD" & t, Field(web, "txtSurname"))
         web.Post("txtAppNINumber", "TKN" & t, "hdEvent", "save")
@@ -119,7 +113,7 @@ Public Class ClientsTests
         AddClient("DEL" & t, "DEL" & t)
         AddClient("CAS" & t, "CAS" & t)
         Db.Exec("insert into cases(applidn) values(@p0)", "CAS" & t)
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx?action=u&clientid=DEL" & t)
         Dim page As String = web.Html
         web.Post("hdAction", "D", "hdEvent", "save")
@@ -137,7 +131,7 @@ Public Class ClientsTests
 
     <Fact>
     Public Sub CancelAndCloseReleaseOnlyTheGeneratedID()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx")
         Dim first As String = Field(web, "txtAppNINumber")
         web.Post("hdEvent", "close")
@@ -169,7 +163,7 @@ Public Class ClientsTests
     <Fact>
     Public Sub TheClientSearchFiltersAndPages()
         Dim t As String = Tag()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         SearchThree(web, t)
         Assert.Equal("3", web.Text("lblTotalRecords"))
         Assert.Equal("2", web.Text("lblTotalPages"))
@@ -201,7 +195,7 @@ Public Class ClientsTests
     <Fact>
     Public Sub ARowIsOpenedOrPickedInThePopup()
         Dim t As String = Tag()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         SearchThree(web, t)
         web.Post("hdEvent", "selrow", "hdRowId", "1")
         Assert.Equal("SB" & t, Field(web, "hdItemID"))
@@ -221,7 +215,7 @@ Public Class ClientsTests
     <Fact>
     Public Sub TheDownloadHoldsTheSearchedRows()
         Dim t As String = Tag()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         SearchThree(web, t)
         web.GetPage("Search/frmPrintSClients.aspx")
         For Each c As String In {"A", "B", "C"}

@@ -32,12 +32,6 @@ Public Class ReportsTests
         Return id
     End Function
 
-    Private Shared Function Admin() As WebSession
-        Dim web As New WebSession
-        web.Login("admin", "admin")
-        Return web
-    End Function
-
     ''' <summary>The part of the page from the first marker up to the second.</summary>
     Private Shared Function Part(ByVal html As String, ByVal after As String, ByVal before As String) As String
         Dim start As Integer = html.IndexOf(after)
@@ -65,7 +59,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub ThePeriodPagesOfferYearsAndQuartersExportAndCancel()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim today As Date = Date.Today
         Dim q As Integer = If(today.Month >= 4, (today.Month - 1) \ 3, 4)
         Dim yearIni As Integer = If(q = 4, today.Year - 1, today.Year)
@@ -88,7 +82,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub TheContractorPagesOfferTheContractorsExportAndCancel()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Reports/frmContractorStage.aspx")
         Assert.Contains("<option value="""">Select...</option>", web.Html)
         Assert.Contains("<option value=""" & ContractorId & """>" & Contractor & "</option>", web.Html)
@@ -107,7 +101,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub TargetsMetCountsTheTargetsOfThePeriodPerGrantType()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintTargetsMet.aspx?" & Period & "All")
         Assert.Equal("System Administrator", web.Text("lblUser"))
         Assert.Equal("1987 - 1988", web.Text("lblYears"))
@@ -121,7 +115,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub AQuarterLeavesOutTheCasesOutsideIt()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintTargetsMet.aspx?" & Period & "Q2")
         Assert.Equal("Quarter 2: July 87 -  September 87", web.Text("lblQuarter"))
         Dim app As String = Part(html, "id=""dgApp""", "id=""dgCOMP""")
@@ -134,7 +128,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub TheQuarterlySummaryCountsEachQuarter()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintQSummary.aspx?" & Period & "All")
         Assert.Equal("All Quarters: April 87 -  March 88", web.Text("lblQuarter"))
         Assert.Equal({"Visits", "3", "1", "0", "0"}, Row(html, "Visits"))
@@ -154,7 +148,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub WorkByAreasCountsTheCasesOfEachAreaByStage()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintWorkbyAreas.aspx?" & Period & "All")
         Assert.Equal("All Quarters: April 87 -  March 88", web.Text("lblQuarter"))
         Assert.Equal("1,1", ByArea(html, "SL21 issued", "Area"))
@@ -167,7 +161,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub GrantTypesByAreasCountTheWorkloadAndTheStagesOfThePeriod()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintGTByAreas.aspx?" & Period & "All")
         Assert.Equal("1987 - 1988", web.Text("lblYears"))
         Assert.Equal("3,1", ByArea(html, GT1, "Grant Type", "Workload"))
@@ -180,7 +174,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub ContractorWorkloadGivesEachContractorsShare()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintContractorWorkload.aspx")
         Dim sl21 As Integer = CInt(web.Text("lblTotSL21")), os As Integer = CInt(web.Text("tblTotOs"))
         Assert.Equal(Db.Scalar("select count(*) from cases where stage = 'SL21' and contractorid is not null").ToString, sl21.ToString)
@@ -190,7 +184,7 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub StageAnalysisCountsTheContractorsCasesByStage()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintContractorWork.aspx?id=" & ContractorId)
         Assert.Equal(Contractor, web.Text("lblContractor"))
         Assert.Equal({"Preliminary", "0"}, Row(html, "Preliminary"))

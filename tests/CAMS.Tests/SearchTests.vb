@@ -11,12 +11,6 @@ Public Class SearchTests
         Return CStr(Db.Scalar("insert into cases(applidn, status, ha) values(@p0, @p1, @p2) returning caseid", id, status, ha))
     End Function
 
-    Private Shared Function Admin() As WebSession
-        Dim web As New WebSession
-        web.Login("admin", "admin")
-        Return web
-    End Function
-
     Private Shared Sub AssertShown(ByVal web As WebSession, ByVal total As Integer, ByVal shown() As String, Optional ByVal hidden() As String = Nothing)
         Assert.Equal(total.ToString, web.Text("lblTotalRecords"))
         For Each id As String In shown
@@ -30,7 +24,7 @@ Public Class SearchTests
     <Fact>
     Public Sub AStoredCaseIsFoundByIdAndOpened()
         Dim id As String = AddCase(Uid(), "N")
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmByCaseId.aspx")
         web.Post("txtCaseId", id & " ", "hdEvent", "search")
         Assert.Equal("/CAMS/New/frmCase.aspx?action=u&caseid=" & id, web.Url.PathAndQuery)
@@ -38,7 +32,7 @@ Public Class SearchTests
 
     <Fact>
     Public Sub AnUnknownCaseIdGivesTheMessage()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmByCaseId.aspx")
         web.Post("txtCaseId", "NO" & Uid(), "hdEvent", "search")
         Assert.EndsWith("/Search/frmByCaseId.aspx", web.Url.AbsolutePath)
@@ -47,7 +41,7 @@ Public Class SearchTests
 
     <Fact>
     Public Sub TheHomeButtonLandsOnAllCases()
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("frmHome.aspx")
         web.Post("btnSCases", "Search Cases")
         Assert.Equal("/CAMS/Search/frmAllCases.aspx", web.Url.AbsolutePath)
@@ -59,7 +53,7 @@ Public Class SearchTests
         Dim surname As String = Uid()
         Dim ids() As String = {AddCase(surname, "N"), AddCase(surname, "A"), AddCase(surname, "CL")}
         AddCase(Uid(), "N")
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmAllCases.aspx")
         web.Post("txtSurname", surname.ToLower, "txtRecordsPerPage", "2", "btnSearch", "Search")
         AssertShown(web, 3, {ids(0), ids(1)}, {ids(2)})
@@ -79,7 +73,7 @@ Public Class SearchTests
         Dim normal As String = AddCase(Uid(), "N", ha)
         Dim immediate As String = AddCase(Uid(), "IA", ha)
         Dim other As String = AddCase(Uid(), "IA")
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmAllCases.aspx")
         web.Post("ddlHA", ha.ToString, "btnSearch", "Search")
         AssertShown(web, 2, {normal, immediate}, {other})
@@ -103,7 +97,7 @@ Public Class SearchTests
                             "stage = 'SL21', grantofficeid = @p1, ta = @p4, contractorid = @p5 where caseid = @p0"
         Db.Exec(sql, a, u, "1", "2", ta, contractor)
         Db.Exec(sql, b, u, "2", "1", ta, contractor)
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmAllCases.aspx")
         web.Post("txtRefNum", "2" & u, "ddlGrantType", u & "2", "txtAddress", " " & u.ToLower & " road", "txtPostcode", u,
                  "ddlGO", u, "ddlStage", "SL21", "ddlTA", ta.ToString, "ddlContractor", contractor.ToString, "btnSearch", "Search")
@@ -121,7 +115,7 @@ Public Class SearchTests
         Dim ha As Integer = Db.AddUser(login, "pw", "HA")
         Dim surname As String = Uid()
         Dim ids() As String = {AddCase(surname, "N", ha), AddCase(surname, "N", ha), AddCase(surname, "A", ha)}
-        Dim web As WebSession = Admin()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmAllCases.aspx")
         web.Post("txtSurname", surname, "ddlHA", ha.ToString, "ddlStatus", "N", "txtRecordsPerPage", "1", "btnSearch", "Search")
         web.GetPage("Search/frmPrintAllCases.aspx")
@@ -149,7 +143,7 @@ Public Class SearchTests
         AssertShown(web, 2, normal, {immediate, others})
         web.GetPage("Search/frmMyCases.aspx?status=IA")
         AssertShown(web, 1, {immediate}, {normal(0), normal(1), others})
-        Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx?errid=11""", Admin().GetPage("Search/frmMyCases.aspx?status=N"))
+        Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx?errid=11""", WebSession.LoggedIn("admin", "admin").GetPage("Search/frmMyCases.aspx?status=N"))
     End Sub
 
 End Class

@@ -63,6 +63,13 @@ Public Class WebSession
         Return Post(all.ToArray)
     End Function
 
+    ''' <summary>A new session logged in as the user.</summary>
+    Public Shared Function LoggedIn(ByVal user As String, ByVal password As String) As WebSession
+        Dim web As New WebSession
+        web.Login(user, password)
+        Return web
+    End Function
+
     Public Function Login(ByVal user As String, ByVal password As String) As String
         GetPage("frmLogin.aspx")
         Return Post("txtUser", user, "txtPassword", password, "btnLogon.x", "10", "btnLogon.y", "10")
