@@ -28,7 +28,7 @@ PGPASSWORD=cams psql -qtA -h 127.0.0.1 -U cams -d "$DB" -c "select case_status_c
 
 # fastcgi-mono-server4 (stubs/ on its PATH for the VB page compiler) and nginx in front of it
 FPORT=$((PORT + 1000))
-mkdir -p "$SITE/Uploads"
+mkdir -p "$SITE/Uploads" "$(sed -n 's/.*pickupDirectoryLocation="\([^"]*\)".*/\1/p' "$SITE/web.config")"
 PATH="$ROOT/stubs:$PATH" MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/CAMS:"$SITE" \
   /socket=tcp:127.0.0.1:$FPORT > "$RUN/fastcgi.log" 2>&1 &
 echo $! > "$RUN/fastcgi.pid"
