@@ -7,7 +7,7 @@ Public Class CC_Security
 
     Public Function GetHasAccessToControl(ByVal prmControlId As String, ByVal prmAccessGroup As String) As Boolean
         If prmControlId = "" Then Return False
-        Return Convert.ToInt32(dataBase.Scalar("select count(*) from controlaccess where controlid = @p0 and accessgroup = @p1", Convert.ToInt32(prmControlId), prmAccessGroup)) > 0
+        Return dataBase.Exists("select 1 from controlaccess where controlid = @p0 and accessgroup = @p1", Convert.ToInt32(prmControlId), prmAccessGroup)
     End Function
 
 End Class

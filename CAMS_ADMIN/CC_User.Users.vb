@@ -16,11 +16,11 @@ Partial Public Class CC_User
     ''' <summary>Adds the user; "USEREXISTS" when the abbreviation is used in the access group, "LOGINEXISTS" when the login is used.</summary>
     Public Function SaveUser(ByVal oUser As EC_User, ByRef strMessage As String) As Boolean
         Try
-            If Convert.ToInt32(dataBase.Scalar("select count(*) from users where accessgroup = @p0 and abbreviation = @p1", oUser.AccessGroup, oUser.Abbreviation)) > 0 Then
+            If dataBase.Exists("select 1 from users where accessgroup = @p0 and abbreviation = @p1", oUser.AccessGroup, oUser.Abbreviation) Then
                 strMessage = "USEREXISTS"
                 Return False
             End If
-            If Convert.ToInt32(dataBase.Scalar("select count(*) from users where login = @p0", oUser.Login)) > 0 Then
+            If dataBase.Exists("select 1 from users where login = @p0", oUser.Login) Then
                 strMessage = "LOGINEXISTS"
                 Return False
             End If
@@ -49,15 +49,15 @@ Partial Public Class CC_User
                 Return False
             End If
             If oOld.AccessGroup <> oUser.AccessGroup Then
-                If Convert.ToInt32(dataBase.Scalar("select count(*) from cases where ha = @p0", oUser.UserID)) > 0 Then
+                If dataBase.Exists("select 1 from cases where ha = @p0", oUser.UserID) Then
                     strMessage = "ERROR_HA"
                     Return False
                 End If
-                If Convert.ToInt32(dataBase.Scalar("select count(*) from cases where ta = @p0", oUser.UserID)) > 0 Then
+                If dataBase.Exists("select 1 from cases where ta = @p0", oUser.UserID) Then
                     strMessage = "ERROR_TA"
                     Return False
                 End If
-                If Convert.ToInt32(dataBase.Scalar("select count(*) from grantoffice_advisors where userid = @p0", oUser.UserID)) > 0 Then
+                If dataBase.Exists("select 1 from grantoffice_advisors where userid = @p0", oUser.UserID) Then
                     strMessage = "ERROR_GO"
                     Return False
                 End If

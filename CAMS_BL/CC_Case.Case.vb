@@ -47,19 +47,12 @@ Partial Public Class CC_Case
         Return Convert.ToString(prmValue, CultureInfo.InvariantCulture).Trim
     End Function
 
-    ''' <summary>The stage the case has reached, from the last milestone date entered.</summary>
-    Friend Shared Function GetStage(ByVal prmCase As EC_Case) As String
-        With prmCase
-            If ToDate(.WCCOMP) IsNot Nothing Then Return "COMP"
-            If ToDate(.WCCOS) IsNot Nothing Then Return "COS"
-            If ToDate(.SL21OnSite) IsNot Nothing Then Return "OS"
-            If ToDate(.AppSL21) IsNot Nothing Then Return "SL21"
-            If ToDate(.AppAproval) IsNot Nothing Then Return "APQ"
-            If ToDate(.AppDate) IsNot Nothing Then Return "APP"
-            If ToDate(.OGCContact) IsNot Nothing OrElse ToDate(.OGCVisited) IsNot Nothing Then Return "OG"
-        End With
-        Return "PRELIM"
-    End Function
+    ''' <summary>Sets the stage the case has reached, from the last milestone date it holds (the page only shows it).</summary>
+    Friend Shared Sub SetStage(ByVal oConn As NpgsqlConnection, ByVal prmCaseId As String)
+        dataBase.CreateCommand(oConn, "update cases set stage = case when wccomp is not null then 'COMP' when wccos is not null then 'COS' " &
+            "when sl21onsite is not null then 'OS' when appsl21 is not null then 'SL21' when appaproval is not null then 'APQ' " &
+            "when appdate is not null then 'APP' when ogccontact is not null or ogcvisited is not null then 'OG' else 'PRELIM' end where caseid = @p0", prmCaseId).ExecuteNonQuery()
+    End Sub
 
 #End Region
 
@@ -97,22 +90,10 @@ Partial Public Class CC_Case
         For Each col As String In cols
             marks.Add("@p" & values.Count) : values.Add(ToDb(prmCase, col))
         Next
-        Dim strSql As String = "insert into cases (" & String.Join(", ", cols) & ", stage, addedby) values (" & String.Join(", ", marks) &
-            ", @p" & values.Count & ", @p" & values.Count + 1 & ") returning caseid"
-        values.Add(GetStage(prmCase)) : values.Add(prmCase.AddedBy)
-        Try
-            Using oConn As NpgsqlConnection = dataBase.GetConnection()
-                Using oTrans As NpgsqlTransaction = oConn.BeginTransaction()
-                    prmCase.CaseID = dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteScalar().ToString
-                    SaveCoEstimates(oConn, prmCase)
-                    oTrans.Commit()
-                End Using
-            End Using
-            Return True
-        Catch ex As Exception
-            prmMessage = ex.Message
-            Return False
-        End Try
+        Dim strSql As String = "insert into cases (" & String.Join(", ", cols) & ", addedby) values (" & String.Join(", ", marks) &
+            ", @p" & values.Count & ") returning caseid"
+        values.Add(prmCase.AddedBy)
+        Return WriteCase(prmCase, strSql, values, prmMessage)
     End Function
 
     ''' <summary>Writes the case and replaces its estimates; "NOEXISTS" when there is no such case.</summary>
@@ -123,16 +104,24 @@ Partial Public Class CC_Case
             sets.Add(col & " = @p" & values.Count) : values.Add(ToDb(prmCase, col))
         Next
         Dim n As Integer = values.Count
-        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", stage = @p" & n & ", changedby = @p" & n + 1 &
-            ", datechanged = now() where caseid = @p" & n + 2
-        values.Add(GetStage(prmCase)) : values.Add(prmCase.ChangedBy) : values.Add(prmCase.CaseID)
+        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & n & ", datechanged = now() where caseid = @p" & n + 1 & " returning caseid"
+        values.Add(prmCase.ChangedBy) : values.Add(prmCase.CaseID)
+        Return WriteCase(prmCase, strSql, values, prmMessage)
+    End Function
+
+    ' Runs the insert or update of the case (returning its id; none: "NOEXISTS"), then sets its stage and
+    ' replaces its estimates, in one transaction.
+    Private Function WriteCase(ByVal prmCase As EC_Case, ByVal strSql As String, ByVal values As List(Of Object), ByRef prmMessage As String) As Boolean
         Try
             Using oConn As NpgsqlConnection = dataBase.GetConnection()
                 Using oTrans As NpgsqlTransaction = oConn.BeginTransaction()
-                    If dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteNonQuery() = 0 Then
+                    Dim oCaseId As Object = dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteScalar()
+                    If oCaseId Is Nothing Then
                         prmMessage = "NOEXISTS"
                         Return False
                     End If
+                    prmCase.CaseID = oCaseId.ToString
+                    SetStage(oConn, prmCase.CaseID)
                     SaveCoEstimates(oConn, prmCase)
                     oTrans.Commit()
                 End Using
@@ -155,16 +144,7 @@ Partial Public Class CC_Case
 
     ''' <summary>Deletes the case and its estimates; "NOEXISTS" when there is no such case.</summary>
     Public Function DeleteCase(ByVal prmCase As EC_Case, ByRef prmMessage As String) As Boolean
-        Try
-            If dataBase.Execute("delete from cases where caseid = @p0", prmCase.CaseID.Trim) = 0 Then
-                prmMessage = "NOEXISTS"
-                Return False
-            End If
-            Return True
-        Catch ex As Exception
-            prmMessage = ex.Message
-            Return False
-        End Try
+        Return dataBase.ExecuteOnRecord("delete from cases where caseid = @p0", prmMessage, prmCase.CaseID.Trim)
     End Function
 
 #End Region

@@ -109,9 +109,7 @@ Partial Public Class CC_Case
             nUpdated += 1
         End If
         caseId = dataBase.CreateCommand(oConn, sql, values).ExecuteScalar().ToString
-        ' The stage follows the milestone dates, as the case page derives it (CC_Case.GetStage).
-        dataBase.CreateCommand(oConn, "update cases set stage = case when wccomp is not null then 'COMP' when wccos is not null then 'COS' when sl21onsite is not null then 'OS' " &
-            "when appsl21 is not null then 'SL21' when appaproval is not null then 'APQ' when appdate is not null then 'APP' when ogccontact is not null or ogcvisited is not null then 'OG' else 'PRELIM' end where caseid = @p0", caseId).ExecuteNonQuery()
+        SetStage(oConn, caseId)
         Return True
     End Function
 

@@ -4,7 +4,7 @@ Partial Public Class CC_Case
 
     ''' <summary>True when a case with the id exists (ids compare without regard to case).</summary>
     Public Function CaseExists(ByVal prmCaseId As String) As Boolean
-        Return Convert.ToInt32(dataBase.Scalar("select count(*) from cases where upper(caseid) = upper(@p0)", prmCaseId)) > 0
+        Return dataBase.Exists("select 1 from cases where upper(caseid) = upper(@p0)", prmCaseId)
     End Function
 
     ''' <summary>
@@ -23,20 +23,20 @@ Partial Public Class CC_Case
                              ByVal prmGO As String, ByVal prmStage As String, ByVal prmHA As String, _
                              ByVal prmTA As String, ByVal prmContractor As String) As DataSet
         Dim values As New List(Of Object)
-        Dim strWhere As New System.Text.StringBuilder(" where 1 = 1")
+        Dim strWhere As String = " where 1 = 1"
 
-        If prmCaseId <> "" Then AddCriterion(strWhere, values, "upper(c.caseid) = upper(@p{0})", prmCaseId)
-        If prmRefNum <> "" Then AddCriterion(strWhere, values, If(prmSimRefNum = "Y", "c.ogsrefnum", "c.ogrefnum") & " ilike '%' || @p{0} || '%'", prmRefNum)
-        If prmGT <> "" Then AddCriterion(strWhere, values, If(prmSimGT = "Y", "c.ogsgranttypeid", "c.granttypeid") & " = @p{0}", prmGT)
-        If prmSurname <> "" Then AddCriterion(strWhere, values, "cl.surname ilike '%' || @p{0} || '%'", prmSurname)
-        If prmAddress <> "" Then AddCriterion(strWhere, values, "cl.address ilike '%' || @p{0} || '%'", prmAddress)
-        If prmPostcode <> "" Then AddCriterion(strWhere, values, "cl.postcode ilike '%' || @p{0} || '%'", prmPostcode)
-        If prmStatus <> "" Then AddCriterion(strWhere, values, "c.status = @p{0}", prmStatus)
-        If prmGO <> "" Then AddCriterion(strWhere, values, "c.grantofficeid = @p{0}", prmGO)
-        If prmStage <> "" Then AddCriterion(strWhere, values, "c.stage = @p{0}", prmStage)
-        If prmHA <> "" Then AddCriterion(strWhere, values, "c.ha = @p{0}", Convert.ToInt32(prmHA))
-        If prmTA <> "" Then AddCriterion(strWhere, values, "c.ta = @p{0}", Convert.ToInt32(prmTA))
-        If prmContractor <> "" Then AddCriterion(strWhere, values, "c.contractorid = @p{0}", Convert.ToInt32(prmContractor))
+        dataBase.AddCondition(strWhere, values, "upper(c.caseid) = upper(@p{0})", prmCaseId)
+        dataBase.AddCondition(strWhere, values, If(prmSimRefNum = "Y", "c.ogsrefnum", "c.ogrefnum") & " ilike '%' || @p{0} || '%'", prmRefNum)
+        dataBase.AddCondition(strWhere, values, If(prmSimGT = "Y", "c.ogsgranttypeid", "c.granttypeid") & " = @p{0}", prmGT)
+        dataBase.AddCondition(strWhere, values, "cl.surname ilike '%' || @p{0} || '%'", prmSurname)
+        dataBase.AddCondition(strWhere, values, "cl.address ilike '%' || @p{0} || '%'", prmAddress)
+        dataBase.AddCondition(strWhere, values, "cl.postcode ilike '%' || @p{0} || '%'", prmPostcode)
+        dataBase.AddCondition(strWhere, values, "c.status = @p{0}", prmStatus)
+        dataBase.AddCondition(strWhere, values, "c.grantofficeid = @p{0}", prmGO)
+        dataBase.AddCondition(strWhere, values, "c.stage = @p{0}", prmStage)
+        If prmHA <> "" Then dataBase.AddCondition(strWhere, values, "c.ha = @p{0}", Convert.ToInt32(prmHA))
+        If prmTA <> "" Then dataBase.AddCondition(strWhere, values, "c.ta = @p{0}", Convert.ToInt32(prmTA))
+        If prmContractor <> "" Then dataBase.AddCondition(strWhere, values, "c.contractorid = @p{0}", Convert.ToInt32(prmContractor))
 
         Dim strSql As String = "select c.caseid, cl.surname, cl.name, cl.address, cl.postcode, s.status, c.stage, c.granttypeid, " & _
             "g.name as grantoffice, ha.fullname as haname, ta.fullname as taname, co.companyname as contractor, " & _
@@ -47,14 +47,9 @@ Partial Public Class CC_Case
             "left join users ha on ha.userid = c.ha " & _
             "left join users ta on ta.userid = c.ta " & _
             "left join contractors co on co.contractorid = c.contractorid" & _
-            strWhere.ToString & " order by c.caseid"
+            strWhere & " order by c.caseid"
         Return dataBase.FillPage("CASES", strSql, prmPage, prmRecordsPerPage, values.ToArray)
     End Function
-
-    Private Sub AddCriterion(ByVal strWhere As System.Text.StringBuilder, ByVal values As List(Of Object), ByVal strCondition As String, ByVal value As Object)
-        strWhere.Append(" and ").Append(String.Format(strCondition, values.Count))
-        values.Add(value)
-    End Sub
 
 #End Region
 

@@ -56,7 +56,7 @@ Partial Public Class CC_Client
                 strError = "ID_EXISTS"
                 Return False
             End If
-            If Convert.ToInt32(dataBase.Scalar("select count(*) from clients where surname = @p0 and upper(address) = upper(@p1)", prmClient.Surname, prmClient.Address)) > 0 Then
+            If dataBase.Exists("select 1 from clients where surname = @p0 and upper(address) = upper(@p1)", prmClient.Surname, prmClient.Address) Then
                 strError = "INFO_EXISTS"
                 Return False
             End If
@@ -115,16 +115,16 @@ Partial Public Class CC_Client
                                ByVal prmWOCCPen As String, ByVal prmWIncSup As String, ByVal prmWPenCred As String, ByVal prmWOthInc As String) As DataSet
         Dim prm As New List(Of Object)
         Dim strWhere As String = String.Empty
-        AddFilter(strWhere, prm, "c.surname ilike '%' || ? || '%'", prmSurname)
-        AddFilter(strWhere, prm, "c.name ilike '%' || ? || '%'", prmName)
-        AddFilter(strWhere, prm, "c.applidn ilike '%' || ? || '%'", prmApplNin)
-        AddFilter(strWhere, prm, "c.address ilike '%' || ? || '%'", prmAddress)
-        AddFilter(strWhere, prm, "c.postcode ilike '%' || ? || '%'", prmPostcode)
-        AddFilter(strWhere, prm, "c.gender = ?", prmGender)
-        AddFilter(strWhere, prm, "c.religion = ?", prmReligion)
+        dataBase.AddCondition(strWhere, prm, "c.surname ilike '%' || @p{0} || '%'", prmSurname)
+        dataBase.AddCondition(strWhere, prm, "c.name ilike '%' || @p{0} || '%'", prmName)
+        dataBase.AddCondition(strWhere, prm, "c.applidn ilike '%' || @p{0} || '%'", prmApplNin)
+        dataBase.AddCondition(strWhere, prm, "c.address ilike '%' || @p{0} || '%'", prmAddress)
+        dataBase.AddCondition(strWhere, prm, "c.postcode ilike '%' || @p{0} || '%'", prmPostcode)
+        dataBase.AddCondition(strWhere, prm, "c.gender = @p{0}", prmGender)
+        dataBase.AddCondition(strWhere, prm, "c.religion = @p{0}", prmReligion)
         If prmAge <> "" Then
             Dim strOp As String = If(prmOYThan = "O", ">", If(prmOYThan = "Y", "<", "="))
-            AddFilter(strWhere, prm, "date_part('year', age(c.appldob)) " & strOp & " ?", Convert.ToInt32(prmAge))
+            dataBase.AddCondition(strWhere, prm, "date_part('year', age(c.appldob)) " & strOp & " @p{0}", Convert.ToInt32(prmAge))
         End If
         If prmIniDVisited <> "" OrElse prmFinDVisited <> "" Then
             Dim strVisited As String = "exists (select 1 from cases k where k.applidn = c.applidn and k.ogcvisited is not null"
@@ -139,8 +139,8 @@ Partial Public Class CC_Client
             strWhere &= " and " & strVisited & ")"
         End If
         If prmSaving = "M" OrElse prmSaving = "L" Then
-            AddFilter(strWhere, prm, "c.savings = ?", prmSaving)
-            If prmSavAmount <> "" Then AddFilter(strWhere, prm, "c.savingamount " & If(prmSaving = "M", ">=", "<=") & " ?", Decimal.Parse(prmSavAmount, CultureInfo.InvariantCulture))
+            dataBase.AddCondition(strWhere, prm, "c.savings = @p{0}", prmSaving)
+            If prmSavAmount <> "" Then dataBase.AddCondition(strWhere, prm, "c.savingamount " & If(prmSaving = "M", ">=", "<=") & " @p{0}", Decimal.Parse(prmSavAmount, CultureInfo.InvariantCulture))
         End If
         If prmWPension = "Y" Then strWhere &= " and c.pension = 'Y'"
         If prmWOCCPen = "Y" Then strWhere &= " and c.occuppension = 'Y'"
@@ -156,14 +156,8 @@ Partial Public Class CC_Client
         Return dataBase.FillPage("CLIENTS", strSql, prmPage, prmRecordsPerPage, prm.ToArray)
     End Function
 
-    Private Sub AddFilter(ByRef strWhere As String, ByVal prm As List(Of Object), ByVal strCondition As String, ByVal value As Object)
-        If value Is Nothing OrElse value.ToString = "" Then Exit Sub
-        strWhere &= " and " & strCondition.Replace("?", "@p" & prm.Count)
-        prm.Add(value)
-    End Sub
-
     Private Function ClientExists(ByVal prmClientId As String) As Boolean
-        Return Convert.ToInt32(dataBase.Scalar("select count(*) from clients where applidn = @p0", prmClientId)) > 0
+        Return dataBase.Exists("select 1 from clients where applidn = @p0", prmClientId)
     End Function
 
     ''' <summary>The client's values in the order of CLIENT_COLUMNS, typed for their columns ("" = null for dates and numbers).</summary>

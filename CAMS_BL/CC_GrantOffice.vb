@@ -39,7 +39,7 @@ Partial Public Class CC_GrantOffice
 
     ''' <summary>Inserts the grant office with its advisors; sError is "EXISTS" when the abbreviation is taken.</summary>
     Public Function SaveGrantOffice(ByVal prmGrantOffice As EC_GrantOffice, ByRef sError As String) As Boolean
-        If Convert.ToInt32(dataBase.Scalar("select count(*) from grantoffices where grantofficeid = @p0", prmGrantOffice.GrantOfficeID)) > 0 Then
+        If dataBase.Exists("select 1 from grantoffices where grantofficeid = @p0", prmGrantOffice.GrantOfficeID) Then
             sError = "EXISTS"
             Return False
         End If

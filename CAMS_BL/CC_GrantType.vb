@@ -26,7 +26,7 @@ Public Class CC_GrantType
     Public Function SaveGrantType(ByVal prmGrantType As EC_GrantType, ByRef sMessage As String) As Boolean
         Try
             With prmGrantType
-                If Convert.ToInt32(dataBase.Scalar("select count(*) from granttypes where granttypeid = @p0", .GrantTypeID)) > 0 Then
+                If dataBase.Exists("select 1 from granttypes where granttypeid = @p0", .GrantTypeID) Then
                     sMessage = "EXISTS"
                     Return False
                 End If

@@ -71,6 +71,21 @@ Public Class dataBase
         Return False
     End Function
 
+    ''' <summary>True when the query returns a row.</summary>
+    Public Shared Function Exists(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Boolean
+        Return Scalar(strSql, prmValues) IsNot Nothing
+    End Function
+
+    ''' <summary>
+    ''' Adds " and <condition>" to a search's where clause when the value is given, the value bound as the
+    ''' next parameter, whose number replaces {0} in the condition.
+    ''' </summary>
+    Public Shared Sub AddCondition(ByRef strWhere As String, ByVal prmValues As List(Of Object), ByVal strCondition As String, ByVal prmValue As Object)
+        If prmValue Is Nothing OrElse prmValue.ToString = "" Then Exit Sub
+        strWhere &= " and " & String.Format(strCondition, prmValues.Count)
+        prmValues.Add(prmValue)
+    End Sub
+
     Public Shared Function Scalar(ByVal strSql As String, ByVal ParamArray prmValues() As Object) As Object
         Using oConn As NpgsqlConnection = GetConnection()
             Return CreateCommand(oConn, strSql, prmValues).ExecuteScalar()

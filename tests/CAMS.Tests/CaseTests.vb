@@ -14,11 +14,6 @@ Public Class CaseTests
         Return Date.Today.AddDays(days).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture)
     End Function
 
-    Private Shared Function Field(ByVal web As WebSession, ByVal name As String) As String
-        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
-        Return If(fields.ContainsKey(name), fields(name), Nothing)
-    End Function
-
     Private Shared Function IsDisabled(ByVal web As WebSession, ByVal id As String) As Boolean
         ' a disabled list is only marked aspNetDisabled; the page's script disables it
         Return Regex.Match(web.Html, "<(input|select|textarea)[^>]*id=""" & id & """[^>]*>").Value.ToLower.Contains("disabled")
@@ -26,7 +21,7 @@ Public Class CaseTests
 
     ''' <summary>The comment history as the page's script leaves it to post (without the rendered indent).</summary>
     Private Shared Function History(ByVal web As WebSession) As String
-        Return Field(web, "txtComm_PrevComm").TrimStart
+        Return web.Field("txtComm_PrevComm").TrimStart
     End Function
 
     Private Shared Function AddClient() As String
@@ -73,15 +68,15 @@ Public Class CaseTests
 
         Dim web As WebSession = Login("admin", "admin")
         web.GetPage("New/frmCase.aspx")
-        Assert.Equal("N", Field(web, "ddlStatus"))
+        Assert.Equal("N", web.Field("ddlStatus"))
         web.Post("hdEvent", "bring_client", "txtApplNIN", nin)
-        Assert.Equal("SURN" & nin, Field(web, "txtApplSurname"))
-        Assert.Equal("AB1 2CD", Field(web, "txtPostcode"))
+        Assert.Equal("SURN" & nin, web.Field("txtApplSurname"))
+        Assert.Equal("AB1 2CD", web.Field("txtPostcode"))
         ' the advisor brings his grant offices; the office brings the reference prefix from its postcode
         web.PostBack("ddlVisit_HA", "hdEvent", "", "ddlVisit_HA", ha.ToString)
         Assert.Contains("value=""" & go & """", web.Html)
         web.PostBack("ddlVisit_GO", "hdEvent", "", "ddlVisit_GO", go, "ddlVisit_GT", "DFG")
-        Assert.Equal("12-", Field(web, "txtVisit_RefNum"))
+        Assert.Equal("12-", web.Field("txtVisit_RefNum"))
         ' one estimate per contractor
         web.Post("hdEvent", "onest_add", "ddlEst_Contractor", contractor, "txtEst_Req", Day(-20), "txtEst_Rec", Day(-10))
         web.Post("hdEvent", "onest_add", "ddlEst_Contractor", contractor, "txtEst_Req", Day(-5))
@@ -92,17 +87,17 @@ Public Class CaseTests
         Dim caseId As String = Regex.Match(web.Html, "caseid=(\w+)").Groups(1).Value
 
         OpenCase(web, caseId)
-        Assert.Equal(caseId, Field(web, "txtCaseId"))
-        Assert.Equal("ANN", Field(web, "txtApplName"))
-        Assert.Equal("APP", Field(web, "txtStage"))
-        Assert.Equal("N", Field(web, "ddlStatus"))
-        Assert.Equal(go, Field(web, "ddlVisit_GO"))
-        Assert.Equal("12-345", Field(web, "txtVisit_RefNum"))
-        Assert.Equal(Day(-30), Field(web, "txtVisit_ClientContact"))
-        Assert.Equal("250.50", Field(web, "txtFA_PortionAmount"))
-        Assert.Equal("on", Field(web, "chkDR_LndCons"))
+        Assert.Equal(caseId, web.Field("txtCaseId"))
+        Assert.Equal("ANN", web.Field("txtApplName"))
+        Assert.Equal("APP", web.Field("txtStage"))
+        Assert.Equal("N", web.Field("ddlStatus"))
+        Assert.Equal(go, web.Field("ddlVisit_GO"))
+        Assert.Equal("12-345", web.Field("txtVisit_RefNum"))
+        Assert.Equal(Day(-30), web.Field("txtVisit_ClientContact"))
+        Assert.Equal("250.50", web.Field("txtFA_PortionAmount"))
+        Assert.Equal("on", web.Field("chkDR_LndCons"))
         Assert.Matches(company & "</td><td>" & Day(-20) & "</td><td>" & Day(-10) & "</td><td>N</td>", web.Html)
-        Assert.Contains("opened", Field(web, "txtComm_PrevComm"))
+        Assert.Contains("opened", web.Field("txtComm_PrevComm"))
     End Sub
 
     <Fact>
@@ -119,8 +114,8 @@ Public Class CaseTests
         Assert.Matches("^" & header & "-*\r\nStatus has changed from Normal to Cancelled\r\n\r\n\r\n" & header & "-*\r\nsecond note\r\n\r\n" &
                        header & "-*\r\nfirst note\r\n\r\n-- 1/1/2020 - someone --\r\nold note$", stored)
         OpenCase(web, caseId)
-        Assert.Equal("CA", Field(web, "ddlStatus"))
-        Assert.Equal("01", Field(web, "ddlReason"))
+        Assert.Equal("CA", web.Field("ddlStatus"))
+        Assert.Equal("01", web.Field("ddlReason"))
         Assert.Equal(stored, History(web))
     End Sub
 
@@ -165,7 +160,7 @@ Public Class CaseTests
         Assert.True(IsDisabled(web, "ddlVisit_GT"))
         Assert.True(IsDisabled(web, "txtComm_NewComm"))
         Assert.DoesNotContain("id=""btnSave""", web.Html)
-        Assert.Equal("00000000", Field(web, "hdAccess"))
+        Assert.Equal("00000000", web.Field("hdAccess"))
 
         OpenCase(web, taStage)
         Assert.True(IsDisabled(web, "ddlVisit_GT"))
@@ -173,7 +168,7 @@ Public Class CaseTests
         Assert.False(IsDisabled(web, "txtComm_NewComm"))
         Assert.Contains("id=""btnSave""", web.Html)
         Assert.DoesNotContain("id=""btnDelete""", web.Html)
-        Assert.Equal("00000001", Field(web, "hdAccess"))
+        Assert.Equal("00000001", web.Field("hdAccess"))
     End Sub
 
     <Fact>
@@ -200,13 +195,13 @@ Public Class CaseTests
             "appaproval", Date.Today.AddDays(-20), "wccomp", Date.Today)
         Dim web As WebSession = Login("admin", "admin")
         OpenCase(web, caseId)
-        Assert.Equal(Day(-60 + 28), Field(web, "txtVisit_VisitTarget"))
-        Assert.Equal("N", Field(web, "txtPMFirst"))
-        Assert.Equal(Day(5), Field(web, "txtFA_TargetApp"))
-        Assert.Equal("", Field(web, "txtPMAmended"))
-        Assert.Equal(Day(-20 + 42), Field(web, "txtFA_TargetIssue"))
-        Assert.Equal(Date.Today.AddDays(-20).AddMonths(6).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture), Field(web, "txtWC_Target"))
-        Assert.Equal("Y", Field(web, "txtPMComp"))
+        Assert.Equal(Day(-60 + 28), web.Field("txtVisit_VisitTarget"))
+        Assert.Equal("N", web.Field("txtPMFirst"))
+        Assert.Equal(Day(5), web.Field("txtFA_TargetApp"))
+        Assert.Equal("", web.Field("txtPMAmended"))
+        Assert.Equal(Day(-20 + 42), web.Field("txtFA_TargetIssue"))
+        Assert.Equal(Date.Today.AddDays(-20).AddMonths(6).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture), web.Field("txtWC_Target"))
+        Assert.Equal("Y", web.Field("txtPMComp"))
     End Sub
 
     <Fact>
@@ -267,17 +262,17 @@ Public Class CaseTests
         OpenCase(web, caseId)
         ' the second row (by company name): into the editor, then chosen for the SL21
         web.Post("hdEvent", "selrow", "hdRowId", "1")
-        Assert.Equal(ids(1), Field(web, "ddlEst_Contractor"))
-        Assert.Equal(Day(-1), Field(web, "txtEst_Req"))
+        Assert.Equal(ids(1), web.Field("ddlEst_Contractor"))
+        Assert.Equal(Day(-1), web.Field("txtEst_Req"))
         web.Post("hdEvent", "onest_asn")
-        Assert.Equal(ids(1), Field(web, "ddlSL21_Contractor"))
+        Assert.Equal(ids(1), web.Field("ddlSL21_Contractor"))
         ' the first row becomes the third contractor's estimate
         web.Post("hdEvent", "selrow", "hdRowId", "0")
         web.Post("hdEvent", "onest_upd", "ddlEst_Contractor", ids(2), "txtEst_Req", Day(-3), "txtEst_Rec", Day(-2))
         ' removing the SL21 contractor's estimate clears that choice
         web.Post("hdEvent", "selrow", "hdRowId", "1")
         web.Post("hdEvent", "onest_rem")
-        Assert.Equal("", Field(web, "ddlSL21_Contractor"))
+        Assert.Equal("", web.Field("ddlSL21_Contractor"))
         web.Post("hdEvent", "save")
         Assert.Equal(ids(2) & "|" & Day(-3) & "|" & Day(-2), Db.Scalar("select string_agg(contractorid || '|' || to_char(datereq, 'DD/MM/YYYY') || '|' || to_char(daterec, 'DD/MM/YYYY'), ',') from coestimates where caseid = @p0", caseId))
     End Sub
@@ -290,13 +285,13 @@ Public Class CaseTests
         Dim architect As String = Db.Scalar("insert into professionals(name, surname, profession) values('NEW', @p0, 'ARCH') returning professionalid", Unique("A")).ToString
         Dim contractor As String = Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", Unique("NEWCO ")).ToString
         web.Post("hdEvent", "updcontrol_clients", "hdTemp", nin)
-        Assert.Equal("SURN" & nin, Field(web, "txtApplSurname"))
+        Assert.Equal("SURN" & nin, web.Field("txtApplSurname"))
         web.Post("hdEvent", "updcontrol_ddlArch_Arch", "hdTemp", architect)
-        Assert.Equal(architect, Field(web, "ddlArch_Arch"))
+        Assert.Equal(architect, web.Field("ddlArch_Arch"))
         web.Post("hdEvent", "updcontrol_EST_Contractor", "hdTemp", contractor)
-        Assert.Equal(contractor, Field(web, "ddlEst_Contractor"))
+        Assert.Equal(contractor, web.Field("ddlEst_Contractor"))
         web.Post("hdEvent", "updcontrol_SL21_Contractor", "hdTemp", contractor)
-        Assert.Equal(contractor, Field(web, "ddlSL21_Contractor"))
+        Assert.Equal(contractor, web.Field("ddlSL21_Contractor"))
         web.Post("hdEvent", "cancel")
         Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
     End Sub
@@ -311,7 +306,7 @@ Public Class CaseTests
         Try
             Dim web As WebSession = Login(ao)
             OpenCase(web, caseId)
-            Assert.Equal("10111111", Field(web, "hdAccess"))
+            Assert.Equal("10111111", web.Field("hdAccess"))
             Assert.True(IsDisabled(web, "ddlArch_Arch"))
             Assert.False(IsDisabled(web, "ddlEst_Contractor"))
         Finally

@@ -12,11 +12,6 @@ Public Class ClientsTests
         Return Convert.ToInt32(Db.Scalar(sql, values))
     End Function
 
-    Private Shared Function Field(ByVal web As WebSession, ByVal name As String) As String
-        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
-        Return If(fields.ContainsKey(name), fields(name), Nothing)
-    End Function
-
     Private Shared Function Rows(ByVal web As WebSession) As Integer
         Return Regex.Matches(web.Html, "fnSelRow\(\d").Count
     End Function
@@ -27,17 +22,17 @@ Public Class ClientsTests
         Dim ot As Integer = CInt(Db.Scalar("insert into professionals(surname, name, profession, address, postcode, email, telephone) values(@p0, 'OT', 'OT', '9 CARE ST', 'OT1 1AA', 'ot@x.org', '0111') returning professionalid", "OT" & t))
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx")
-        Dim generated As String = Field(web, "txtAppNINumber")
+        Dim generated As String = web.Field("txtAppNINumber")
         Assert.Matches("^TMP\d{6}$", generated)
         Assert.Equal(1, Count("select count(*) from generatedclientids where clientid = @p0", generated))
         Assert.Contains(">OT OT" & t & "<", web.Html)
         web.PostBack("ddlOTName", "ddlOTName", ot.ToString)
-        Assert.Equal("9 CARE ST", Field(web, "txtDClientsAddress"))
+        Assert.Equal("9 CARE ST", web.Field("txtDClientsAddress"))
         Dim added As Integer = CInt(Db.Scalar("insert into professionals(surname, profession, address) values(@p0, 'OT', '7 NEW ST') returning professionalid", "NEWOT" & t))
         web.Post("hdEvent", "updcontrol", "hdTemp", added.ToString)
-        Assert.Equal(added.ToString, Field(web, "ddlOTName"))
-        Assert.Equal("7 NEW ST", Field(web, "txtDClientsAddress"))
-        Assert.Equal("", Field(web, "hdEvent"))
+        Assert.Equal(added.ToString, web.Field("ddlOTName"))
+        Assert.Equal("7 NEW ST", web.Field("txtDClientsAddress"))
+        Assert.Equal("", web.Field("hdEvent"))
 
         Dim ni As String = "NI" & t
         Dim values() As String = {"ddlTitle", "MRS", "ddlGender", "F", "txtSurname", "SMITH" & t, "txtName", "JANE",
@@ -90,7 +85,7 @@ Public Class ClientsTests
         Dim caseId As String = Db.Scalar("insert into cases(applidn) values(@p0) returning caseid", "OLD" & t).ToString
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx?action=u&clientid=OLD" & t)
-        Assert.Equal("UPD" & t, Field(web, "txtSurname"))
+        Assert.Equal("UPD" & t, web.Field("txtSurname"))
         web.Post("txtAppNINumber", "TKN" & t, "hdEvent", "save")
         Assert.StartsWith("Applicant NI number already exists", web.Text("lblMessage"))
 
@@ -133,11 +128,11 @@ Public Class ClientsTests
     Public Sub CancelAndCloseReleaseOnlyTheGeneratedID()
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmClients.aspx")
-        Dim first As String = Field(web, "txtAppNINumber")
+        Dim first As String = web.Field("txtAppNINumber")
         web.Post("hdEvent", "close")
         Assert.Equal(0, Count("select count(*) from generatedclientids where clientid = @p0", first))
         web.GetPage("New/frmClients.aspx")
-        Dim second As String = Field(web, "txtAppNINumber")
+        Dim second As String = web.Field("txtAppNINumber")
         Assert.NotEqual(first, second)
         web.Post("hdEvent", "cancel")
         Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
@@ -198,11 +193,11 @@ Public Class ClientsTests
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         SearchThree(web, t)
         web.Post("hdEvent", "selrow", "hdRowId", "1")
-        Assert.Equal("SB" & t, Field(web, "hdItemID"))
+        Assert.Equal("SB" & t, web.Field("hdItemID"))
         Assert.Contains("PAGE_GRID_ITEM_SELECTED", web.Html)
         web.Post("hdEvent", "openclient")
         Assert.Contains("/CAMS/New/frmClients.aspx", web.Url.AbsolutePath)
-        Assert.Equal("SRCH" & t & "B", Field(web, "txtSurname"))
+        Assert.Equal("SRCH" & t & "B", web.Field("txtSurname"))
 
         web.GetPage("Search/frmSClient.aspx?event=popup")
         web.Post("txtSurname", "SRCH" & t & "A", "btnSearch", "Search")

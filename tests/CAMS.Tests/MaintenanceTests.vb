@@ -16,11 +16,6 @@ Public Class MaintenanceTests
         Return Nothing
     End Function
 
-    ''' <summary>The value of the input with the id on the current page.</summary>
-    Private Shared Function Value(ByVal web As WebSession, ByVal id As String) As String
-        Return WebSession.Attr(Regex.Match(web.Html, "<input[^>]*\bid=""" & id & """[^>]*>").Value, "value")
-    End Function
-
     ''' <summary>Selects the row showing the text, as its view link does.</summary>
     Private Shared Sub SelectRow(ByVal web As WebSession, ByVal text As String)
         Dim row As String = RowOf(web, text)
@@ -42,16 +37,16 @@ Public Class MaintenanceTests
                  "txtPostcode", "ab1 2cd", "txtEmail", "a@b.uk", "txtTelephone", "0123", "txtMobile", "0777")
         Assert.Equal("OT", Db.Scalar("select profession from professionals where surname = 'MNTSMITH' and name = 'ANN'"))
         SelectRow(web, "MNTSMITH")
-        Assert.Equal("AB1 2CD", Value(web, "txtPostcode"))
-        Assert.Equal("a@b.uk", Value(web, "txtEmail"))
+        Assert.Equal("AB1 2CD", web.Field("txtPostcode"))
+        Assert.Equal("a@b.uk", web.Field("txtEmail"))
         Assert.Matches("<option selected=""selected"" value=""OT"">", web.Html)
         web.Post("hdEvent", "save", "txtName", "beth", "ddlProfession", "SURV")
         Assert.Equal("SURV", Db.Scalar("select profession from professionals where surname = 'MNTSMITH' and name = 'BETH'"))
-        Assert.Equal("BETH", Value(web, "txtName"))
+        Assert.Equal("BETH", web.Field("txtName"))
         web.Post("hdEvent", "save", "hdAction", "D")
         Assert.Equal(0L, Db.Scalar("select count(*) from professionals where surname = 'MNTSMITH'"))
         Assert.Null(RowOf(web, "MNTSMITH"))
-        Assert.Equal("", Value(web, "txtSurname"))
+        Assert.Equal("", web.Field("txtSurname"))
     End Sub
 
     <Fact>
@@ -63,8 +58,8 @@ Public Class MaintenanceTests
         Assert.Equal("N|*|1234.50|2|3", Db.Scalar("select vatreg || '|*' || vatnumber || '|' || valuework || '|' || location || '|' || warrantyid from contractors where companyname = 'MNTBUILD'"))
         Assert.Contains(">£1,234.50<", web.Html)
         SelectRow(web, "MNTBUILD")
-        Assert.Equal("JOE", Value(web, "txtContactName"))
-        Assert.Equal("1234.50", Value(web, "txtValueWork"))
+        Assert.Equal("JOE", web.Field("txtContactName"))
+        Assert.Equal("1234.50", web.Field("txtValueWork"))
         web.Post("hdEvent", "save", "chkVatRegistered", "on", "txtVATNumber", "GB2", "txtValueWork", "")
         Assert.Equal("Y|*GB2|", Db.Scalar("select vatreg || '|*' || vatnumber || '|' || coalesce(valuework::text, '') from contractors where companyname = 'MNTBUILD'"))
         Assert.Matches("<input[^>]*id=""chkVatRegistered""[^>]*checked", web.Html)
@@ -89,7 +84,7 @@ Public Class MaintenanceTests
         casePage.PostBack("ddlVisit_HA", "hdEvent", "", "ddlVisit_HA", ha.ToString)
         Assert.Contains("value=""MNTGO""", casePage.Html)
         SelectRow(web, "MNTGO")
-        Assert.Equal("MAINT OFFICE", Value(web, "txtGrantOffice"))
+        Assert.Equal("MAINT OFFICE", web.Field("txtGrantOffice"))
         Assert.Equal(2, Regex.Matches(web.Html, "type=""checkbox""[^>]*checked").Count)
         web.Post("hdEvent", "save", "txtGrantOffice", "new office")
         Assert.Equal(2L, Db.Scalar("select count(*) from grantoffice_advisors a join grantoffices g using (grantofficeid) where g.name = 'NEW OFFICE'"))
@@ -104,10 +99,10 @@ Public Class MaintenanceTests
         web.Post("hdEvent", "save", "txtGrantType", "maint grant", "txtAbbreviation", "mntgt", "txtThreshold", "5")
         Assert.Equal("MAINT GRANT|5", Db.Scalar("select description || '|' || threshold from granttypes where granttypeid = 'MNTGT'"))
         SelectRow(web, "MNTGT")
-        Assert.Equal("MAINT GRANT", Value(web, "txtGrantType"))
+        Assert.Equal("MAINT GRANT", web.Field("txtGrantType"))
         web.Post("hdEvent", "save", "txtThreshold", "7")
         Assert.Equal(7, Db.Scalar("select threshold from granttypes where granttypeid = 'MNTGT'"))
-        Assert.Equal("7", Value(web, "txtThreshold"))
+        Assert.Equal("7", web.Field("txtThreshold"))
         web.Post("hdEvent", "save", "hdAction", "D")
         Assert.Equal(0L, Db.Scalar("select count(*) from granttypes where granttypeid = 'MNTGT'"))
     End Sub

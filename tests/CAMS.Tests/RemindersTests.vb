@@ -33,7 +33,7 @@ Public Class RemindersTests
             Assert.Contains("readonly", Box(web, "txtThresholdW"))
             web.Post("hdEvent", "selrow_RS", "hdRowId_RS", RowIndex(web.Html, "fnSelRow_RS", "3"))
             Assert.DoesNotContain("readonly", Box(web, "txtThresholdW"))
-            Assert.Equal(weeks, WebSession.FormFields(web.Html)("txtThresholdW") & "|" & WebSession.FormFields(web.Html)("txtTTTRBRT"))
+            Assert.Equal(weeks, web.Field("txtThresholdW") & "|" & web.Field("txtTTTRBRT"))
             web.Post("hdEvent", "update_RS", "txtThresholdW", "10", "txtTTTRBRT", "3")
             Assert.Equal("2|RM7 & TEST GRANT", Db.Scalar("select threshold || '|' || description from granttypes where granttypeid = 'RM7'").ToString)
             web.Post("btnSave", "Save")

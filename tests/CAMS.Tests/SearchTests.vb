@@ -61,7 +61,7 @@ Public Class SearchTests
         web.PostBack("PagingBar1", "__EVENTARGUMENT", "2")
         AssertShown(web, 3, {ids(2)}, {ids(0), ids(1)})
         web.Post("hdEvent", "selrow", "hdRowId", "0")
-        Assert.Equal(ids(2), WebSession.FormFields(web.Html)("hdItemID"))
+        Assert.Equal(ids(2), web.Field("hdItemID"))
         Assert.Contains("PAGE_GRID_ITEM_SELECTED", web.Html)
         web.Post("hdEvent", "openclient")
         Assert.Equal("/CAMS/New/frmCase.aspx?action=u&caseid=" & ids(2), web.Url.PathAndQuery)

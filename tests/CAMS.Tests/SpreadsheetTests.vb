@@ -64,7 +64,7 @@ Public Class SpreadsheetTests
         web.Login("admin", "admin")
         web.GetPage("Spreadsheet/frmExportCases.aspx")
         Assert.Contains("frmPrintExportCases.aspx?yearini=", web.Html)
-        Dim status As String = WebSession.FormFields(web.Html)("ddlStatus")
+        Dim status As String = web.Field("ddlStatus")
         Assert.Equal("All", status)
 
         Dim query As String = "Spreadsheet/frmPrintExportCases.aspx?yearini=2001&yearend=2002&quarter=Q1&status="

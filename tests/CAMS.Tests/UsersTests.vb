@@ -22,22 +22,17 @@ Public Class UsersTests
         Return result
     End Function
 
-    Private Shared Function Field(ByVal web As WebSession, ByVal name As String) As String
-        Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
-        Return If(fields.ContainsKey(name), fields(name), Nothing)
-    End Function
-
     ''' <summary>Clicks the select link of the user's row, as fnSelRow(i) does.</summary>
     Private Shared Sub SelectUser(ByVal web As WebSession, ByVal login As String)
         Dim index As Integer = Rows(web).FindIndex(Function(r) r(4) = login)
         Assert.True(index >= 0, login & " is not listed")
         web.Post("hdRowId", index.ToString, "hdEvent", "selrow")
-        Assert.Equal(login, Field(web, "txtLogin"))
+        Assert.Equal(login, web.Field("txtLogin"))
     End Sub
 
     ''' <summary>Saves the form as btnSave does; the page's script has put the hidden password into the password box.</summary>
     Private Shared Function Save(ByVal web As WebSession, ByVal ParamArray pairs() As String) As String
-        Dim all As New List(Of String)({"txtPassword", Field(web, "hdPassword"), "hdEvent", "save"})
+        Dim all As New List(Of String)({"txtPassword", web.Field("hdPassword"), "hdEvent", "save"})
         all.AddRange(pairs)
         Return web.Post(all.ToArray)
     End Function
@@ -50,10 +45,10 @@ Public Class UsersTests
     Public Sub AUserAddedThroughThePageLogsIn()
         Db.Exec("delete from users where login = 'u3new'")
         Dim web As WebSession = OpenUsers()
-        Assert.Equal("I", Field(web, "hdAction"))
+        Assert.Equal("I", web.Field("hdAction"))
         web.Post("txtSurname", "Newman", "txtName", "Nora", "txtAbbr", "nn3", "txtLogin", "u3new", "txtPassword", "secret",
                  "txtEmail", " nora@example.org ", "ddlAccessGroup", "TA", "chkAllowInternetCnn", "on", "hdEvent", "save")
-        Assert.Equal("", Field(web, "txtLogin"))
+        Assert.Equal("", web.Field("txtLogin"))
         Assert.Contains(Rows(web), Function(r) r(4) = "u3new" AndAlso r(1) = "NEWMAN" AndAlso r(5) = "Technical Advisor")
         Assert.Equal("NEWMAN|NORA|NN3|TA|nora@example.org|N|Y|admin", Db.Scalar("select concat_ws('|', surname, name, abbreviation, accessgroup, email, emailnotif, connectoutside, addedby) from users where login = 'u3new'"))
         Assert.Equal(CAMS.Util.Encrypt("secret"), Db.Scalar("select password from users where login = 'u3new'"))
@@ -70,22 +65,22 @@ Public Class UsersTests
         Db.Exec("update users set email = 'old@example.org', emailnotif = 'Y' where userid = @p0", id)
         Dim web As WebSession = OpenUsers()
         SelectUser(web, "u3edit")
-        Assert.Equal("U", Field(web, "hdAction"))
-        Assert.Equal(id.ToString, Field(web, "hdItemID"))
-        Assert.Equal("pw3", Field(web, "hdPassword"))
-        Assert.Equal("TA", Field(web, "ddlAccessGroup"))
-        Assert.Equal("old@example.org", Field(web, "txtEmail"))
-        Assert.Equal("on", Field(web, "chkActNotification"))
-        Assert.Equal("on", Field(web, "chkAllowInternetCnn"))
+        Assert.Equal("U", web.Field("hdAction"))
+        Assert.Equal(id.ToString, web.Field("hdItemID"))
+        Assert.Equal("pw3", web.Field("hdPassword"))
+        Assert.Equal("TA", web.Field("ddlAccessGroup"))
+        Assert.Equal("old@example.org", web.Field("txtEmail"))
+        Assert.Equal("on", web.Field("chkActNotification"))
+        Assert.Equal("on", web.Field("chkAllowInternetCnn"))
         Assert.Contains("class=""PAGE_GRID_ITEM_SELECTED""", web.Html)
         Save(web, "txtEmail", "new@example.org", "ddlAccessGroup", "AO")
         Assert.Equal("new@example.org|AO|admin", Db.Scalar("select concat_ws('|', email, accessgroup, changedby) from users where userid = @p0", id))
         Assert.Equal(CAMS.Util.Encrypt("pw3"), Db.Scalar("select password from users where userid = @p0", id))
-        Assert.Equal("new@example.org", Field(web, "txtEmail"))
+        Assert.Equal("new@example.org", web.Field("txtEmail"))
         web.Post("hdEvent", "add")
-        Assert.Equal("", Field(web, "txtLogin"))
-        Assert.Equal("", Field(web, "hdItemID"))
-        Assert.Equal("I", Field(web, "hdAction"))
+        Assert.Equal("", web.Field("txtLogin"))
+        Assert.Equal("", web.Field("hdItemID"))
+        Assert.Equal("I", web.Field("hdAction"))
     End Sub
 
     <Fact>
@@ -136,7 +131,7 @@ Public Class UsersTests
         web.Post("hdAction", "D", "hdEvent", "save")
         Assert.Equal(0L, Db.Scalar("select count(*) from users where userid = @p0", gone))
         Assert.DoesNotContain(Rows(web), Function(r) r(4) = "u3gone")
-        Assert.Equal("I", Field(web, "hdAction"))
+        Assert.Equal("I", web.Field("hdAction"))
         SelectUser(web, "u3kept")
         web.Post("hdAction", "D", "hdEvent", "save")
         Assert.Equal("The user could not be deleted.", web.Text("lblMessage"))

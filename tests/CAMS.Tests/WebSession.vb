@@ -26,10 +26,7 @@ Public Class WebSession
 
     ''' <summary>Posts the current page's form with the given name/value pairs set over its own fields.</summary>
     Public Function Post(ByVal ParamArray pairs() As String) As String
-        Dim fields As Dictionary(Of String, String) = FormFields(Html)
-        For i As Integer = 0 To pairs.Length - 2 Step 2
-            fields(pairs(i)) = pairs(i + 1)
-        Next
+        Dim fields As Dictionary(Of String, String) = FormFields(Html, pairs)
         Dim action As Match = Regex.Match(Html, "<form[^>]*action=""([^""]*)""", RegexOptions.IgnoreCase)
         Dim target As New Uri(Url, HttpUtility.HtmlDecode(If(action.Success, action.Groups(1).Value, Url.ToString)))
         Dim body As New List(Of String)
@@ -44,10 +41,7 @@ Public Class WebSession
     ''' <summary>Posts the current page's form as multipart, with a chosen file in the file input fileField.</summary>
     Public Function Upload(ByVal fileField As String, ByVal fileName As String, ByVal content As Byte(), ByVal ParamArray pairs() As String) As String
         Dim form As New MultipartFormDataContent
-        Dim fields As Dictionary(Of String, String) = FormFields(Html)
-        For i As Integer = 0 To pairs.Length - 2 Step 2
-            fields(pairs(i)) = pairs(i + 1)
-        Next
+        Dim fields As Dictionary(Of String, String) = FormFields(Html, pairs)
         For Each f As KeyValuePair(Of String, String) In fields
             form.Add(New StringContent(f.Value), """" & f.Key & """")
         Next
@@ -83,7 +77,8 @@ Public Class WebSession
         Return Html
     End Function
 
-    Public Shared Function FormFields(ByVal page As String) As Dictionary(Of String, String)
+    ''' <summary>The fields a page's form posts, with the given name/value pairs set over them.</summary>
+    Public Shared Function FormFields(ByVal page As String, ByVal ParamArray pairs() As String) As Dictionary(Of String, String)
         Dim fields As New Dictionary(Of String, String)
         For Each tag As Match In Regex.Matches(page, "<input\b[^>]*>", RegexOptions.IgnoreCase)
             Dim type As String = Attr(tag.Value, "type").ToLower
@@ -104,6 +99,9 @@ Public Class WebSession
         For Each area As Match In Regex.Matches(page, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             fields(Attr("<x " & area.Groups(1).Value & ">", "name")) = HttpUtility.HtmlDecode(area.Groups(2).Value)
         Next
+        For i As Integer = 0 To pairs.Length - 2 Step 2
+            fields(pairs(i)) = pairs(i + 1)
+        Next
         Return fields
     End Function
 
@@ -111,6 +109,12 @@ Public Class WebSession
         Dim m As Match = Regex.Match(tag, "\b" & name & "\s*=\s*(""([^""]*)""|'([^']*)'|([^\s>]+))", RegexOptions.IgnoreCase)
         If Not m.Success Then Return ""
         Return HttpUtility.HtmlDecode(m.Groups(2).Value & m.Groups(3).Value & m.Groups(4).Value)
+    End Function
+
+    ''' <summary>The value the current page's form posts for the field (Nothing when it posts none).</summary>
+    Public Function Field(ByVal name As String) As String
+        Dim fields As Dictionary(Of String, String) = FormFields(Html)
+        Return If(fields.ContainsKey(name), fields(name), Nothing)
     End Function
 
     ''' <summary>The text of the element with the given id on the current page ("" when absent).</summary>
