@@ -25,7 +25,7 @@ Partial Public Class CC_User
                 Return False
             End If
             dataBase.Execute("insert into users (login, password, name, surname, abbreviation, accessgroup, email, emailnotif, connectoutside, addedby) values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9)",
-                             oUser.Login, oUser.Password, oUser.Name, oUser.Surname, oUser.Abbreviation, oUser.AccessGroup, oUser.Email, oUser.EmailNotif, oUser.ConnectOutside, oUser.AddedBy)
+                             oUser.Login, System.Text.Encoding.UTF8.GetBytes(oUser.Password), oUser.Name, oUser.Surname, oUser.Abbreviation, oUser.AccessGroup, oUser.Email, oUser.EmailNotif, oUser.ConnectOutside, oUser.AddedBy)
             Return True
         Catch ex As Exception
             strMessage = ex.Message
@@ -63,7 +63,7 @@ Partial Public Class CC_User
                 End If
             End If
             dataBase.Execute("update users set password = @p1, name = @p2, surname = @p3, abbreviation = @p4, accessgroup = @p5, email = @p6, emailnotif = @p7, connectoutside = @p8, changedby = @p9, datechanged = now() where userid = @p0",
-                             oUser.UserID, oUser.Password, oUser.Name, oUser.Surname, oUser.Abbreviation, oUser.AccessGroup, oUser.Email, oUser.EmailNotif, oUser.ConnectOutside, oUser.ChangedBy)
+                             oUser.UserID, System.Text.Encoding.UTF8.GetBytes(oUser.Password), oUser.Name, oUser.Surname, oUser.Abbreviation, oUser.AccessGroup, oUser.Email, oUser.EmailNotif, oUser.ConnectOutside, oUser.ChangedBy)
             Return True
         Catch ex As Exception
             strMessage = ex.Message

@@ -3,7 +3,7 @@ Partial Public Class CC_User
     Private Const USER_COLUMNS As String = "select userid, login, password, name, surname, abbreviation, accessgroup, email, emailnotif, connectoutside, addedby, changedby from users"
 
     Public Function GetUserByLogin(ByVal prmLogin As String) As DataSet
-        Return dataBase.Fill(Nothing, "USERS", USER_COLUMNS & " where login = @p0", prmLogin)
+        Return FillUsers(" where login = @p0", prmLogin)
     End Function
 
     Public Function GetUserObjectByLogin(ByVal prmLogin As String) As EC_User
@@ -11,7 +11,22 @@ Partial Public Class CC_User
     End Function
 
     Public Function GetUserByID(ByVal prmUserId As Integer) As EC_User
-        Return ToUser(dataBase.Fill(Nothing, "USERS", USER_COLUMNS & " where userid = @p0", prmUserId))
+        Return ToUser(FillUsers(" where userid = @p0", prmUserId))
+    End Function
+
+    ''' <summary>
+    ''' The users of the condition, with the password as Util.Encrypt gave it: the column keeps that
+    ''' string's UTF-8 bytes, since it may hold character 0, which a text column refuses.
+    ''' </summary>
+    Private Function FillUsers(ByVal strWhere As String, ByVal prmValue As Object) As DataSet
+        Dim ds As DataSet = dataBase.Fill(Nothing, "USERS", USER_COLUMNS & strWhere, prmValue)
+        Dim dt As DataTable = ds.Tables(0)
+        dt.Columns("password").ColumnName = "passwordbytes"
+        dt.Columns.Add("password", GetType(String))
+        For Each dr As DataRow In dt.Rows
+            dr("password") = System.Text.Encoding.UTF8.GetString(dr("passwordbytes"))
+        Next
+        Return ds
     End Function
 
     Private Function ToUser(ByVal ds As DataSet) As EC_User

@@ -1,8 +1,8 @@
-''' <summary>A CAMS user, kept in the session as XML.</summary>
+''' <summary>A CAMS user, kept in the session as XML (without its password).</summary>
 Public Class EC_User
     Public Property UserID As Integer
     Public Property Login As String
-    Public Property Password As String
+    <System.Xml.Serialization.XmlIgnore> Public Property Password As String
     Public Property Name As String
     Public Property Surname As String
     Public Property Abbreviation As String

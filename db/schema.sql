@@ -6,7 +6,7 @@ create table if not exists accessgroups (
 create table if not exists users (
   userid serial primary key,
   login varchar(30) not null unique,
-  password text not null default '',
+  password bytea not null default '',
   name varchar(50) not null default '',
   surname varchar(50) not null default '',
   fullname text generated always as (name || ' ' || surname) stored,

@@ -13,7 +13,8 @@ CAMS_RUN=$CAMS_RUN bash "$ROOT/scripts/stop.sh"
 rm -rf "$SITE" "$CAMS_RUN/mail"; mkdir -p "$SITE" "$CAMS_RUN/mail"
 tar -C "$ROOT/src" --exclude=./obj -cf - . | tar -C "$SITE" -xf -
 sed -i -e "s|Database=[^;]*;|Database=$DB;|" -e "s|127.0.0.1:8080|127.0.0.1:$PORT|" \
-  -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$CAMS_RUN/mail\"|" "$SITE/web.config"
+  -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$CAMS_RUN/mail\"|" \
+  -e 's|customErrors mode="RemoteOnly"|customErrors mode="On"|' "$SITE/web.config"  # errors shown as to a remote client
 PGVER=$(ls /etc/postgresql | sort -n | tail -1)
 pg_ctlcluster "$PGVER" main start 2>/dev/null || true
 until su postgres -c "pg_isready -q"; do sleep 1; done

@@ -30,7 +30,7 @@ Public Class Db
     Public Shared Function AddUser(ByVal login As String, ByVal password As String, ByVal group As String, Optional ByVal outside As String = "Y") As Integer
         Exec("delete from users where login = @p0", login)
         Return CInt(Scalar("insert into users(login, password, name, surname, abbreviation, accessgroup, email, emailnotif, connectoutside, addedby) values(@p0, @p1, @p0, 'Tester', upper(substr(@p0, 1, 5)), @p2, '', 'N', @p3, 'test') returning userid",
-                           login, CAMS.Util.Encrypt(password), group, outside))
+                           login, System.Text.Encoding.UTF8.GetBytes(CAMS.Util.Encrypt(password)), group, outside))
     End Function
 
 End Class

@@ -78,6 +78,15 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub AnErrorOnAPageInAFolderShowsTheErrorPage()
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
+        web.GetPage("Settings/frmUsers.aspx")
+        web.Post("__VIEWSTATE", "broken", "hdEvent", "save")
+        Assert.EndsWith("/CAMS/frmErrorMsg.aspx", web.Url.AbsolutePath)
+        Assert.Contains("An unexpected error has occurred.", web.Html)
+    End Sub
+
+    <Fact>
     Public Sub TheMessagePageShowsAccessDenied()
         Dim web As New WebSession
         web.Login("admin", "admin")

@@ -41,33 +41,40 @@ Public Class UsersTests
         Return CStr(Db.Scalar("select accessgroup from users where login = @p0", login))
     End Function
 
+    Private Shared Function StoredPassword(ByVal login As String) As String
+        Return System.Text.Encoding.UTF8.GetString(CType(Db.Scalar("select password from users where login = @p0", login), Byte()))
+    End Function
+
+    ''' <summary>The Util.Encrypt form of 5stars holds character 0, which neither a text column nor XML takes.</summary>
     <Fact>
     Public Sub AUserAddedThroughThePageLogsIn()
         Db.Exec("delete from users where login = 'u3new'")
         Dim web As WebSession = OpenUsers()
         Assert.Equal("I", web.Field("hdAction"))
-        web.Post("txtSurname", "Newman", "txtName", "Nora", "txtAbbr", "nn3", "txtLogin", "u3new", "txtPassword", "secret",
+        web.Post("txtSurname", "Newman", "txtName", "Nora", "txtAbbr", "nn3", "txtLogin", "u3new", "txtPassword", "5stars",
                  "txtEmail", " nora@example.org ", "ddlAccessGroup", "TA", "chkAllowInternetCnn", "on", "hdEvent", "save")
         Assert.Equal("", web.Field("txtLogin"))
         Assert.Contains(Rows(web), Function(r) r(4) = "u3new" AndAlso r(1) = "NEWMAN" AndAlso r(5) = "Technical Advisor")
         Assert.Equal("NEWMAN|NORA|NN3|TA|nora@example.org|N|Y|admin", Db.Scalar("select concat_ws('|', surname, name, abbreviation, accessgroup, email, emailnotif, connectoutside, addedby) from users where login = 'u3new'"))
-        Assert.Equal(CAMS.Util.Encrypt("secret"), Db.Scalar("select password from users where login = 'u3new'"))
-        Dim newUser As New WebSession
-        newUser.Login("u3new", "secret")
+        Assert.Equal(CAMS.Util.Encrypt("5stars"), StoredPassword("u3new"))
+        Dim newUser As WebSession = WebSession.LoggedIn("u3new", "5stars")
         Assert.EndsWith("/CAMS/default.htm", newUser.Url.AbsolutePath)
+        newUser.GetPage("Search/frmAllCases.aspx")
+        Assert.EndsWith("/CAMS/Search/frmAllCases.aspx", newUser.Url.AbsolutePath)
+        Assert.DoesNotContain("frmLogin.aspx", newUser.Html)
         web.Post("hdEvent", "cancel")
         Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
     End Sub
 
     <Fact>
     Public Sub ASelectedUserIsShownAndUpdated()
-        Dim id As Integer = Db.AddUser("u3edit", "pw3", "TA")
+        Dim id As Integer = Db.AddUser("u3edit", "secret1", "TA")
         Db.Exec("update users set email = 'old@example.org', emailnotif = 'Y' where userid = @p0", id)
         Dim web As WebSession = OpenUsers()
         SelectUser(web, "u3edit")
         Assert.Equal("U", web.Field("hdAction"))
         Assert.Equal(id.ToString, web.Field("hdItemID"))
-        Assert.Equal("pw3", web.Field("hdPassword"))
+        Assert.Equal("secret1", web.Field("hdPassword"))
         Assert.Equal("TA", web.Field("ddlAccessGroup"))
         Assert.Equal("old@example.org", web.Field("txtEmail"))
         Assert.Equal("on", web.Field("chkActNotification"))
@@ -75,7 +82,7 @@ Public Class UsersTests
         Assert.Contains("class=""PAGE_GRID_ITEM_SELECTED""", web.Html)
         Save(web, "txtEmail", "new@example.org", "ddlAccessGroup", "AO")
         Assert.Equal("new@example.org|AO|admin", Db.Scalar("select concat_ws('|', email, accessgroup, changedby) from users where userid = @p0", id))
-        Assert.Equal(CAMS.Util.Encrypt("pw3"), Db.Scalar("select password from users where userid = @p0", id))
+        Assert.Equal(CAMS.Util.Encrypt("secret1"), StoredPassword("u3edit"))
         Assert.Equal("new@example.org", web.Field("txtEmail"))
         web.Post("hdEvent", "add")
         Assert.Equal("", web.Field("txtLogin"))
