@@ -60,7 +60,7 @@ Partial Public Class CC_Case
 
     ''' <summary>The case with its estimates (company names joined), every field trimmed; Nothing when not found.</summary>
     Public Function GetCaseByID(ByVal prmCaseId As String) As EC_Case
-        Dim ds As DataSet = dataBase.Fill(Nothing, "CASE", "select * from cases where caseid = @p0", prmCaseId.Trim)
+        Dim ds As DataSet = dataBase.Fill(Nothing, "CASE", "select * from cases where upper(caseid) = upper(@p0)", prmCaseId.Trim)
         If ds.Tables(0).Rows.Count = 0 Then Return Nothing
         Dim dr As DataRow = ds.Tables(0).Rows(0)
         Dim oCase As New EC_Case
@@ -104,7 +104,7 @@ Partial Public Class CC_Case
             sets.Add(col & " = @p" & values.Count) : values.Add(ToDb(prmCase, col))
         Next
         Dim n As Integer = values.Count
-        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & n & ", datechanged = now() where caseid = @p" & n + 1 & " returning caseid"
+        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & n & ", datechanged = now() where upper(caseid) = upper(@p" & n + 1 & ") returning caseid"
         values.Add(prmCase.ChangedBy) : values.Add(prmCase.CaseID)
         Return WriteCase(prmCase, strSql, values, prmMessage)
     End Function
@@ -144,7 +144,7 @@ Partial Public Class CC_Case
 
     ''' <summary>Deletes the case and its estimates; "NOEXISTS" when there is no such case.</summary>
     Public Function DeleteCase(ByVal prmCase As EC_Case, ByRef prmMessage As String) As Boolean
-        Return dataBase.ExecuteOnRecord("delete from cases where caseid = @p0", prmMessage, prmCase.CaseID.Trim)
+        Return dataBase.ExecuteOnRecord("delete from cases where upper(caseid) = upper(@p0)", prmMessage, prmCase.CaseID.Trim)
     End Function
 
 #End Region
@@ -178,7 +178,7 @@ Partial Public Class CC_Case
     ''' TTTRBRT weeks (REMINDERID, DESCRIPTION, TARGET).
     ''' </summary>
     Public Function GetRemindersByCase(ByVal prmCaseId As String) As DataSet
-        Return dataBase.Fill(Nothing, "REMINDERS", "select reminderid, description, to_char(target, 'DD/MM/YYYY') as target from case_targets where caseid = @p0 and raised order by reminderid", prmCaseId.Trim)
+        Return dataBase.Fill(Nothing, "REMINDERS", "select reminderid, description, to_char(target, 'DD/MM/YYYY') as target from case_targets where upper(caseid) = upper(@p0) and raised order by reminderid", prmCaseId.Trim)
     End Function
 
 #End Region

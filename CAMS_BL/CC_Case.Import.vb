@@ -62,7 +62,7 @@ Partial Public Class CC_Case
         Dim contractor As Object = look("select min(contractorid) from contractors where upper(companyname) = upper(@p0)", att("CONTRACTORNAME"))
         If (contractor Is Nothing OrElse IsDBNull(contractor)) And att("CONTRACTORNAME") <> "" Then errors.Add(4)
 
-        Dim caseId As String = att("CASEID")
+        Dim caseId As String = att("CASEID").ToUpper
         If errors.Count > 0 Then
             For Each nErrorId As Integer In errors
                 dataBase.CreateCommand(oConn, "insert into importlogerrors(logimportid, errorid, description, caseid) values(@p0, @p1, @p2, @p3)",
@@ -78,7 +78,7 @@ Partial Public Class CC_Case
         End If
 
         ' The case page's rule: a completion-paid date closes the case unless it is cancelled; removing it reopens it.
-        Dim oldComp As Object = look("select wccomp from cases where caseid = @p0", caseId)
+        Dim oldComp As Object = look("select wccomp from cases where upper(caseid) = @p0", caseId)
         Dim status As String = att("STATUS").ToUpper
         If att("COMP") <> "" AndAlso status <> "CA" Then
             status = "CL"
@@ -105,7 +105,7 @@ Partial Public Class CC_Case
             For i As Integer = 1 To ImportColumns.Length - 1
                 sets.Add(ImportColumns(i) & " = @p" & i)
             Next
-            sql = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where caseid = @p0 returning caseid"
+            sql = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
             nUpdated += 1
         End If
         caseId = dataBase.CreateCommand(oConn, sql, values).ExecuteScalar().ToString

@@ -31,7 +31,7 @@ Partial Public Class CC_Client
 
     ''' <summary>The client, or Nothing.</summary>
     Public Function GetClientByID(ByVal prmClientId As String) As EC_Client
-        Dim ds As DataSet = dataBase.Fill(Nothing, "CLIENTS", "select " & CLIENT_COLUMNS & " from clients where applidn = @p0", prmClientId)
+        Dim ds As DataSet = dataBase.Fill(Nothing, "CLIENTS", "select " & CLIENT_COLUMNS & " from clients where upper(applidn) = upper(@p0)", prmClientId)
         If ds.Tables(0).Rows.Count = 0 Then Return Nothing
         Dim oClient As New EC_Client
         For Each col As DataColumn In ds.Tables(0).Columns
@@ -80,14 +80,14 @@ Partial Public Class CC_Client
                 strError = "OLDID_NOEXISTS"
                 Return False
             End If
-            If prmClient.ApplIDN <> prmOldId AndAlso ClientExists(prmClient.ApplIDN) Then
+            If prmClient.ApplIDN.ToUpper <> prmOldId.ToUpper AndAlso ClientExists(prmClient.ApplIDN) Then
                 strError = "NEWID_EXISTS"
                 Return False
             End If
             Dim prm As New List(Of Object)(Values(prmClient))
             prm.Add(prmClient.ChangedBy)
             prm.Add(prmOldId)
-            dataBase.Execute("update clients set (" & CLIENT_COLUMNS & ", changedby) = (" & Params(prm.Count - 1) & "), datechanged = now() where applidn = @p" & (prm.Count - 1), prm.ToArray)
+            dataBase.Execute("update clients set (" & CLIENT_COLUMNS & ", changedby) = (" & Params(prm.Count - 1) & "), datechanged = now() where upper(applidn) = upper(@p" & (prm.Count - 1) & ")", prm.ToArray)
             strError = String.Empty
             Return True
         Catch ex As Exception
@@ -98,7 +98,7 @@ Partial Public Class CC_Client
 
     ''' <summary>Deletes the client. strError: NOEXISTS, or the error (e.g. the client has cases).</summary>
     Public Function DeleteClient(ByVal prmClient As EC_Client, ByRef strError As String) As Boolean
-        Return dataBase.ExecuteOnRecord("delete from clients where applidn = @p0", strError, prmClient.ApplIDN)
+        Return dataBase.ExecuteOnRecord("delete from clients where upper(applidn) = upper(@p0)", strError, prmClient.ApplIDN)
     End Function
 
     ''' <summary>
@@ -157,7 +157,7 @@ Partial Public Class CC_Client
     End Function
 
     Private Function ClientExists(ByVal prmClientId As String) As Boolean
-        Return dataBase.Exists("select 1 from clients where applidn = @p0", prmClientId)
+        Return dataBase.Exists("select 1 from clients where upper(applidn) = upper(@p0)", prmClientId)
     End Function
 
     ''' <summary>The client's values in the order of CLIENT_COLUMNS, typed for their columns ("" = null for dates and numbers).</summary>

@@ -69,7 +69,7 @@ Public Class CaseTests
         Dim web As WebSession = Login("admin", "admin")
         web.GetPage("New/frmCase.aspx")
         Assert.Equal("N", web.Field("ddlStatus"))
-        web.Post("hdEvent", "bring_client", "txtApplNIN", nin)
+        web.Post("hdEvent", "bring_client", "txtApplNIN", nin.ToLower)
         Assert.Equal("SURN" & nin, web.Field("txtApplSurname"))
         Assert.Equal("AB1 2CD", web.Field("txtPostcode"))
         ' the advisor brings his grant offices; the office brings the reference prefix from its postcode
@@ -102,7 +102,8 @@ Public Class CaseTests
 
     <Fact>
     Public Sub AnUpdateKeepsTheCommentHistoryWithTheStatusChanges()
-        Dim caseId As String = AddCase("applidn", AddClient(), "comments", "-- 1/1/2020 - someone --" & vbCrLf & "old note")
+        ' an id stored in lower case, which the page writes back upper-cased
+        Dim caseId As String = AddCase("caseid", Unique("lc").ToLower, "applidn", AddClient(), "comments", "-- 1/1/2020 - someone --" & vbCrLf & "old note")
         Dim web As WebSession = Login("admin", "admin")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "txtComm_NewComm", "first note", "txtComm_PrevComm", History(web))

@@ -23,11 +23,13 @@ Public Class SearchTests
 
     <Fact>
     Public Sub AStoredCaseIsFoundByIdAndOpened()
-        Dim id As String = AddCase(Uid(), "N")
+        Dim id As String = Uid()
+        Db.Exec("insert into cases(caseid) values(@p0)", id)
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Search/frmByCaseId.aspx")
-        web.Post("txtCaseId", id & " ", "hdEvent", "search")
-        Assert.Equal("/CAMS/New/frmCase.aspx?action=u&caseid=" & id, web.Url.PathAndQuery)
+        web.Post("txtCaseId", id.ToLower & " ", "hdEvent", "search")
+        Assert.Equal("/CAMS/New/frmCase.aspx?action=u&caseid=" & id.ToLower, web.Url.PathAndQuery)
+        Assert.Equal(id, web.Field("txtCaseId"))
     End Sub
 
     <Fact>
