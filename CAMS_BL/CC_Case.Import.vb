@@ -9,15 +9,16 @@ Partial Public Class CC_Case
         "ogrefsche", "ogccontact", "ogcvisited", "ogamdsche", "ogrefnum", "ogsimult", "ogsgranttypeid", "ogsrefnum", "appdate", "appaproval",
         "apprevsch", "contractorid", "sl21onsite", "wccos", "wccomp", "wcovercost", "wcgrant", "wcsovercost", "wcsgrant", "canceldate", "comments"}
 
-    ' The reasons a row is not stored, by errorid.
+    ' The reasons a row is not stored, by errorid: something unknown it names (1-6), or a value the database refuses (7, 8).
     Private Shared ReadOnly ImportErrors() As String = {"", "CASE NOT PROCESSED: Unknown HA", "CASE NOT PROCESSED: Unknown Grant Office",
-        "CASE NOT PROCESSED: Unknown Grant Type", "CASE NOT PROCESSED: Unknown Contractor"}
+        "CASE NOT PROCESSED: Unknown Grant Type", "CASE NOT PROCESSED: Unknown Contractor", "CASE NOT PROCESSED: Unknown Status",
+        "CASE NOT PROCESSED: Unknown Reason", "CASE NOT PROCESSED: Value Too Long", "CASE NOT PROCESSED: Invalid Value"}
 
     ''' <summary>
     ''' Stores the rows (ROOT/TABLA, dates MM/dd/yyyy) of an imported workbook: a case whose CASEID is new is added,
     ''' one that exists is updated, its client looked up or added by APPLIDN. A row naming an unknown HA, grant
-    ''' office, grant type or contractor is not stored and is logged. prmLogId returns the import log id, or the
-    ''' message when nothing could be stored.
+    ''' office, grant type, contractor, status or reason, or holding a value the database refuses, is not stored
+    ''' and is logged. prmLogId returns the import log id, or the message when nothing could be stored.
     ''' </summary>
     Public Function ImportCases(ByVal prmXml As String, ByVal prmAccessGroup As String, ByVal prmUserId As Integer, ByVal prmLogin As String, ByVal prmFileName As String, ByVal prmRows As Integer, ByVal prmInvalid As Integer, ByRef prmLogId As String) As Boolean
         Using oConn As NpgsqlConnection = dataBase.GetConnection()
@@ -43,74 +44,100 @@ Partial Public Class CC_Case
         End Using
     End Function
 
-    ' Stores one row; False (with its errors logged) when it names something unknown.
-    Private Function ImportRow(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal row As XmlElement, ByVal prmLogin As String, ByRef nAdded As Integer, ByRef nUpdated As Integer) As Boolean
-        Dim look = Function(query As String, value As String) As Object
-                       If value = "" Then Return Nothing
-                       Return dataBase.CreateCommand(oConn, query, value).ExecuteScalar()
-                   End Function
-        Dim att = Function(name As String) row.GetAttribute(name).Trim
-        Dim errors As New List(Of Integer)
-        Dim ha As Object = look("select userid from users where accessgroup = 'HA' and upper(abbreviation) = upper(@p0)", att("HA"))
-        If ha Is Nothing And att("HA") <> "" Then errors.Add(1)
-        Dim go As Object = look("select grantofficeid from grantoffices where upper(grantofficeid) = upper(@p0)", att("GO"))
-        If go Is Nothing And att("GO") <> "" Then errors.Add(2)
-        Dim gtSql As String = "select granttypeid from granttypes where upper(granttypeid) = upper(@p0)"
-        Dim gt As Object = look(gtSql, att("GTYPE"))
-        Dim sgt As Object = look(gtSql, att("SGTYPE"))
-        If (gt Is Nothing And att("GTYPE") <> "") Or (sgt Is Nothing And att("SGTYPE") <> "") Then errors.Add(3)
-        Dim contractor As Object = look("select min(contractorid) from contractors where upper(companyname) = upper(@p0)", att("CONTRACTORNAME"))
-        If (contractor Is Nothing OrElse IsDBNull(contractor)) And att("CONTRACTORNAME") <> "" Then errors.Add(4)
+    ' The first column of the query's row for a value given in the row, or Nothing.
+    Private Shared Function ImportLookUp(ByVal oConn As NpgsqlConnection, ByVal strSql As String, ByVal strValue As String) As Object
+        If strValue = "" Then Return Nothing
+        Dim oValue As Object = dataBase.CreateCommand(oConn, strSql, strValue).ExecuteScalar()
+        Return If(IsDBNull(oValue), Nothing, oValue)
+    End Function
 
-        Dim caseId As String = att("CASEID").ToUpper
-        If errors.Count > 0 Then
-            For Each nErrorId As Integer In errors
-                dataBase.CreateCommand(oConn, "insert into importlogerrors(logimportid, errorid, description, caseid) values(@p0, @p1, @p2, @p3)",
-                                       nLogId, nErrorId, ImportErrors(nErrorId), If(caseId = "", att("APPLIDN"), caseId)).ExecuteNonQuery()
-            Next
+    ' Notes a value of the row that names nothing known under the error.
+    Private Shared Sub CheckKnown(ByVal oValue As Object, ByVal strGiven As String, ByVal nErrorId As Integer, ByVal lstErrors As List(Of Integer))
+        If oValue Is Nothing AndAlso strGiven <> "" AndAlso Not lstErrors.Contains(nErrorId) Then lstErrors.Add(nErrorId)
+    End Sub
+
+    ' Logs the row as not stored for each error, under its case id (or its NI number when it has none).
+    Private Shared Sub LogImportErrors(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal row As XmlElement, ByVal lstErrors As List(Of Integer))
+        Dim strCaseId As String = row.GetAttribute("CASEID").Trim.ToUpper
+        For Each nErrorId As Integer In lstErrors
+            dataBase.CreateCommand(oConn, "insert into importlogerrors(logimportid, errorid, description, caseid) values(@p0, @p1, @p2, @p3)",
+                                   nLogId, nErrorId, ImportErrors(nErrorId), If(strCaseId = "", row.GetAttribute("APPLIDN").Trim, strCaseId)).ExecuteNonQuery()
+        Next
+    End Sub
+
+    ' Stores one row; False (with its errors logged) when it names something unknown or the database refuses it.
+    Private Function ImportRow(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal row As XmlElement, ByVal prmLogin As String, ByRef nAdded As Integer, ByRef nUpdated As Integer) As Boolean
+        Dim oRowValues As New Dictionary(Of String, String)
+        For Each oAttr As XmlAttribute In row.Attributes
+            oRowValues(oAttr.Name) = oAttr.Value.Trim
+        Next
+        Dim lstErrors As New List(Of Integer)
+        Dim oHA As Object = ImportLookUp(oConn, "select userid from users where accessgroup = 'HA' and upper(abbreviation) = upper(@p0)", oRowValues("HA"))
+        CheckKnown(oHA, oRowValues("HA"), 1, lstErrors)
+        Dim oGO As Object = ImportLookUp(oConn, "select grantofficeid from grantoffices where upper(grantofficeid) = upper(@p0)", oRowValues("GO"))
+        CheckKnown(oGO, oRowValues("GO"), 2, lstErrors)
+        Dim strGrantTypeSql As String = "select granttypeid from granttypes where upper(granttypeid) = upper(@p0)"
+        Dim oGrantType As Object = ImportLookUp(oConn, strGrantTypeSql, oRowValues("GTYPE"))
+        CheckKnown(oGrantType, oRowValues("GTYPE"), 3, lstErrors)
+        Dim oSGrantType As Object = ImportLookUp(oConn, strGrantTypeSql, oRowValues("SGTYPE"))
+        CheckKnown(oSGrantType, oRowValues("SGTYPE"), 3, lstErrors)
+        Dim oContractor As Object = ImportLookUp(oConn, "select min(contractorid) from contractors where upper(companyname) = upper(@p0)", oRowValues("CONTRACTORNAME"))
+        CheckKnown(oContractor, oRowValues("CONTRACTORNAME"), 4, lstErrors)
+        Dim oStatus As Object = ImportLookUp(oConn, "select idsequence from casestatus where idsequence = upper(@p0)", oRowValues("STATUS"))
+        CheckKnown(oStatus, oRowValues("STATUS"), 5, lstErrors)
+        Dim oReason As Object = ImportLookUp(oConn, "select idsequence from reasons where upper(idsequence) = upper(@p0)", oRowValues("REASONCODE"))
+        CheckKnown(oReason, oRowValues("REASONCODE"), 6, lstErrors)
+        If lstErrors.Count > 0 Then
+            LogImportErrors(oConn, nLogId, row, lstErrors)
             Return False
         End If
 
-        Dim applIdn As String = att("APPLIDN").ToUpper
-        If applIdn <> "" AndAlso look("select 1 from clients where applidn = @p0", applIdn) Is Nothing Then
-            dataBase.CreateCommand(oConn, "insert into clients(applidn, title, surname, name, address, appldob, telephone, addedby) values(@p0, (select min(idsequence) from titles where upper(description) = upper(@p1) or idsequence = upper(@p1)), @p2, @p3, @p4, @p5, @p6, @p7)",
-                                   applIdn, att("TITLEDESC"), att("SURNAME"), att("NAME"), att("ADDRESS"), ImportDate(att("DOB")), att("TEL"), prmLogin).ExecuteNonQuery()
-        End If
+        dataBase.CreateCommand(oConn, "savepoint importrow").ExecuteNonQuery()
+        Try
+            Dim strApplIdn As String = oRowValues("APPLIDN").ToUpper
+            If ImportLookUp(oConn, "select 1 from clients where upper(applidn) = @p0", strApplIdn) Is Nothing AndAlso strApplIdn <> "" Then
+                dataBase.CreateCommand(oConn, "insert into clients(applidn, title, surname, name, address, appldob, telephone, addedby) values(@p0, (select min(idsequence) from titles where upper(description) = upper(@p1) or idsequence = upper(@p1)), @p2, @p3, @p4, @p5, @p6, @p7)",
+                                       strApplIdn, oRowValues("TITLEDESC"), oRowValues("SURNAME"), oRowValues("NAME"), oRowValues("ADDRESS"), ImportDate(oRowValues("DOB")), oRowValues("TEL"), prmLogin).ExecuteNonQuery()
+            End If
 
-        ' The case page's rule: a completion-paid date closes the case unless it is cancelled; removing it reopens it.
-        Dim oldComp As Object = look("select wccomp from cases where upper(caseid) = @p0", caseId)
-        Dim status As String = att("STATUS").ToUpper
-        If att("COMP") <> "" AndAlso status <> "CA" Then
-            status = "CL"
-        ElseIf att("COMP") = "" AndAlso oldComp IsNot Nothing AndAlso Not IsDBNull(oldComp) AndAlso status <> "CA" Then
-            status = "N"
-        End If
+            ' The case page's rule: a completion-paid date closes the case unless it is cancelled; removing it reopens it.
+            Dim strCaseId As String = oRowValues("CASEID").ToUpper
+            Dim oOldComp As Object = dataBase.CreateCommand(oConn, "select coalesce(wccomp::text, '') from cases where upper(caseid) = @p0", strCaseId).ExecuteScalar()
+            Dim strStatus As String = oStatus.ToString
+            If oRowValues("COMP") <> "" AndAlso strStatus <> "CA" Then
+                strStatus = "CL"
+            ElseIf oRowValues("COMP") = "" AndAlso oOldComp IsNot Nothing AndAlso oOldComp.ToString <> "" AndAlso strStatus <> "CA" Then
+                strStatus = "N"
+            End If
 
-        Dim values() As Object = {caseId, If(applIdn = "", Nothing, applIdn), status, If(att("REASONCODE") = "", Nothing, att("REASONCODE")), gt, go, ha,
-            ImportDate(att("SCHEDULE")), ImportDate(att("CLIENT")), ImportDate(att("VISIT")), ImportDate(att("AMENDED")), att("REFNUM"),
-            If(sgt Is Nothing, "N", "Y"), sgt, att("SREFNUM"), ImportDate(att("APPLICATION")), ImportDate(att("APPROVED")), ImportDate(att("REVISED")),
-            contractor, ImportDate(att("ONSITE")), ImportDate(att("COMS")), ImportDate(att("COMP")), ImportAmount(att("OVCOST")),
-            ImportAmount(att("CGRANT")), ImportAmount(att("SOVCOST")), ImportAmount(att("SCGRANT")), ImportDate(att("CANCDATE")), att("COMMENT"), prmLogin}
-        Dim sql As String
-        If oldComp Is Nothing Then
-            Dim params As New List(Of String)
-            For i As Integer = 0 To ImportColumns.Length
-                params.Add("@p" & i)
-            Next
-            If caseId = "" Then params(0) = "default"
-            sql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", params) & ") returning caseid"
-            nAdded += 1
-        Else
-            Dim sets As New List(Of String)
-            For i As Integer = 1 To ImportColumns.Length - 1
-                sets.Add(ImportColumns(i) & " = @p" & i)
-            Next
-            sql = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
-            nUpdated += 1
-        End If
-        caseId = dataBase.CreateCommand(oConn, sql, values).ExecuteScalar().ToString
-        SetStage(oConn, caseId)
-        Return True
+            Dim oValues() As Object = {strCaseId, If(strApplIdn = "", Nothing, strApplIdn), strStatus, oReason, oGrantType, oGO, oHA,
+                ImportDate(oRowValues("SCHEDULE")), ImportDate(oRowValues("CLIENT")), ImportDate(oRowValues("VISIT")), ImportDate(oRowValues("AMENDED")), oRowValues("REFNUM"),
+                If(oSGrantType Is Nothing, "N", "Y"), oSGrantType, oRowValues("SREFNUM"), ImportDate(oRowValues("APPLICATION")), ImportDate(oRowValues("APPROVED")), ImportDate(oRowValues("REVISED")),
+                oContractor, ImportDate(oRowValues("ONSITE")), ImportDate(oRowValues("COMS")), ImportDate(oRowValues("COMP")), ImportAmount(oRowValues("OVCOST")),
+                ImportAmount(oRowValues("CGRANT")), ImportAmount(oRowValues("SOVCOST")), ImportAmount(oRowValues("SCGRANT")), ImportDate(oRowValues("CANCDATE")), oRowValues("COMMENT"), prmLogin}
+            Dim strSql As String
+            If oOldComp Is Nothing Then
+                Dim lstParams As New List(Of String)
+                For i As Integer = 0 To ImportColumns.Length
+                    lstParams.Add("@p" & i)
+                Next
+                If strCaseId = "" Then lstParams(0) = "default"
+                strSql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", lstParams) & ") returning caseid"
+            Else
+                Dim lstSets As New List(Of String)
+                For i As Integer = 1 To ImportColumns.Length - 1
+                    lstSets.Add(ImportColumns(i) & " = @p" & i)
+                Next
+                strSql = "update cases set " & String.Join(", ", lstSets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
+            End If
+            SetStage(oConn, dataBase.CreateCommand(oConn, strSql, oValues).ExecuteScalar().ToString)
+            If oOldComp Is Nothing Then nAdded += 1 Else nUpdated += 1
+            Return True
+        Catch ex As PostgresException
+            dataBase.CreateCommand(oConn, "rollback to savepoint importrow").ExecuteNonQuery()
+            LogImportErrors(oConn, nLogId, row, New List(Of Integer) From {If(ex.SqlState = "22001", 7, 8)})
+            Return False
+        End Try
     End Function
 
     Private Shared Function ImportDate(ByVal prmValue As String) As Object

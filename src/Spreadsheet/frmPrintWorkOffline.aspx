@@ -1,6 +1,6 @@
 <%@ Page Language="VB" AutoEventWireup="false" Inherits="CAMS.frmPrintWorkOffline" %>
 <html>
-<head><title>CAMS - Work Offline</title></head>
+<head><meta http-equiv="Content-Type" content="text/html; charset=utf-8"><title>CAMS - Work Offline</title></head>
 <body>
 <asp:DataGrid id="dgResults" runat="server" AutoGenerateColumns="False" BorderWidth="1">
   <Columns>

@@ -27,7 +27,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>Opens an .xls or .xlsx workbook (told apart by content), or a text file as Save writes it.</summary>
+        ''' <summary>Opens an .xls or .xlsx workbook (told apart by content), or an HTML table saved as .xls.</summary>
         Public Function Open(ByVal Filename As String) As Workbook
             Dim book As New Workbook(Filename, Me)
             _books.Add(book)

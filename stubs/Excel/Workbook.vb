@@ -1,8 +1,10 @@
 ' Stand-in for Microsoft Excel (Microsoft.Office.Interop.Excel): a workbook read whole into memory with
-' ExcelDataReader (cell values and their number formats). Save writes the first sheet's displayed text as a
-' comma-separated file, which Open reads again.
+' ExcelDataReader (cell values and their number formats), or an HTML table saved as .xls, which Excel opens
+' as a sheet of the table's text. Save writes the first sheet's displayed text as such an HTML table.
 Imports System.IO
+Imports System.Net
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports ExcelDataReader
 
 Namespace Microsoft.Office.Interop.Excel
@@ -19,14 +21,15 @@ Namespace Microsoft.Office.Interop.Excel
                 Dim head(3) As Byte
                 stream.Read(head, 0, 4)
                 stream.Position = 0
-                ' A binary .xls (compound document) has 65536 rows, later formats 1048576.
-                Dim maxRows As Integer = If(head(0) = &HD0 AndAlso head(1) = &HCF, 65536, 1048576)
+                ' An .xlsx (zip) has 1048576 rows, an .xls (a compound document or an HTML table) 65536.
+                Dim maxRows As Integer = If(head(0) = &H50 AndAlso head(1) = &H4B, 1048576, 65536)
                 Dim reader As IExcelDataReader
                 Try
                     reader = ExcelReaderFactory.CreateReader(stream)
                 Catch ex As Exceptions.HeaderException
                     stream.Position = 0
-                    reader = ExcelReaderFactory.CreateCsvReader(stream)
+                    _sheets.Add(HtmlSheet(New StreamReader(stream).ReadToEnd, maxRows))
+                    Return
                 End Try
                 Using reader
                     Do
@@ -44,6 +47,21 @@ Namespace Microsoft.Office.Interop.Excel
             End Using
         End Sub
 
+        ' The first table of an HTML page: a row a <tr>, a cell a <td> or <th>, its text without tags, HTML-decoded.
+        Private Shared Function HtmlSheet(ByVal html As String, ByVal maxRows As Integer) As Worksheet
+            Dim sheet As New Worksheet("Sheet1", maxRows)
+            Dim options As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Singleline
+            Dim table As String = Regex.Match(html, "<table\b.*?</table>", options).Value
+            For Each tr As Match In Regex.Matches(table, "<tr\b.*?</tr>", options)
+                Dim row As New List(Of Cell)
+                For Each td As Match In Regex.Matches(tr.Value, "<t[dh]\b[^>]*>(.*?)</t[dh]>", options)
+                    row.Add(New Cell With {.Value = WebUtility.HtmlDecode(Regex.Replace(td.Groups(1).Value, "<[^>]*>", ""))})
+                Next
+                sheet.Grid.Add(row)
+            Next
+            Return sheet
+        End Function
+
         Public ReadOnly Property Worksheets As Sheets
             Get
                 Return _sheets
@@ -51,16 +69,16 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Sub Save()
-            Dim sb As New StringBuilder
+            Dim sb As New StringBuilder("<table>")
             Dim sheet As Worksheet = _sheets(1)
             For r As Integer = 1 To sheet.Grid.Count
-                Dim fields As New List(Of String)
+                sb.Append("<tr>")
                 For c As Integer = 1 To sheet.Grid(r - 1).Count
-                    fields.Add("""" & sheet.CellText(r, c).Replace("""", """""") & """")
+                    sb.Append("<td>").Append(WebUtility.HtmlEncode(sheet.CellText(r, c))).Append("</td>")
                 Next
-                sb.Append(String.Join(",", fields)).Append(vbCrLf)
+                sb.Append("</tr>").Append(vbCrLf)
             Next
-            File.WriteAllText(_path, sb.ToString, Encoding.UTF8)
+            File.WriteAllText(_path, sb.Append("</table>").ToString, Encoding.UTF8)
         End Sub
 
         Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)

@@ -39,6 +39,38 @@ Public Class SpreadsheetTests
         Assert.Equal(0L, Db.Scalar("select count(*) from cases where caseid = 'XA9003'"))
     End Sub
 
+    ''' <summary>Sets cell col (0-based) of the case's row in an HTML sheet; Nothing as the case id copies the row with that new id.</summary>
+    Private Shared Function SetCell(ByVal sheet As String, ByVal caseId As String, ByVal col As Integer, ByVal value As String) As String
+        Dim row As String = Regex.Match(sheet, "<tr[^>]*>\s*<td>&nbsp;" & caseId & "</td>.*?</tr>", RegexOptions.Singleline).Value
+        Dim cell As Match = Regex.Matches(row, "<td>.*?</td>", RegexOptions.Singleline)(col)
+        Dim changed As String = row.Substring(0, cell.Index) & "<td>" & value & "</td>" & row.Substring(cell.Index + cell.Length)
+        Return sheet.Replace(row, If(col = 0, row, "") & changed)
+    End Function
+
+    <Fact>
+    Public Sub TheWorkOfflineSheetImportsBackAndRowsTheDatabaseRefusesAreLogged()
+        Db.Exec("delete from cases where upper(caseid) like 'XR900_'")
+        Dim ha As Integer = Db.AddUser("xrha", "pw", "HA")
+        Db.Exec("update users set abbreviation = 'XR' where userid = @p0", ha)
+        Db.Exec("insert into cases(caseid, status, stage, ha, ogccontact) values('XR9001', 'N', 'OG', @p0, '2024-02-01'), ('XR9002', 'N', 'OG', @p0, null), ('XR9003', 'N', 'OG', @p0, null)", ha)
+        Dim sheet As String = WebSession.LoggedIn("xrha", "pw").GetPage("Spreadsheet/frmPrintWorkOffline.aspx")
+        sheet = SetCell(sheet, "XR9001", 32, "Back from offline")
+        sheet = SetCell(sheet, "XR9001", 0, "&nbsp;xr9004")
+        sheet = SetCell(sheet, "XR9002", 29, "X")
+        sheet = SetCell(sheet, "XR9003", 17, New String("9"c, 21))
+
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
+        web.GetPage("Spreadsheet/frmImport.aspx")
+        web.Upload("fileField", "WorkOffline.xls", System.Text.Encoding.UTF8.GetBytes(sheet), "btnImport", "Import")
+        Dim log As String = web.Text("txtLog")
+        Assert.Contains("Total Records" & vbTab & ":  4" & vbCr & "Total Records Added" & vbTab & ":  1" & vbCr &
+                        "Total Records Updated" & vbTab & ":  1" & vbCr & "Total Records Failed" & vbTab & ":  2" & vbCr, log)
+        Assert.Contains(vbCr & "CASE NOT PROCESSED: Unknown Status" & vbCr & vbTab & "XR9002" & vbCr, log)
+        Assert.EndsWith(vbCr & "CASE NOT PROCESSED: Value Too Long" & vbCr & vbTab & "XR9003", log)
+        Assert.Equal("XR9001|Back from offline|2024-02-01|OG;XR9002||OG;XR9003||OG;XR9004|Back from offline|2024-02-01|OG",
+                     Db.Scalar("select string_agg(concat_ws('|', caseid, comments, ogccontact, stage), ';' order by caseid) from cases where upper(caseid) like 'XR900_'"))
+    End Sub
+
     <Fact>
     Public Sub TheImportRefusesAnEmptyUploadAFileThatIsNotXlsAndAWrongHeaderRow()
         Dim web As New WebSession
