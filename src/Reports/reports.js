@@ -1,9 +1,16 @@
 // The report pages' client script: year checks and the Export buttons that open the download pages.
+// One message a mistake: the blurs that the alert and the focus back cause show none until the user types or clicks again.
+var yearAlerted = false;
+document.addEventListener('keydown', function () { yearAlerted = false; }, true);
+document.addEventListener('mousedown', function () { yearAlerted = false; }, true);
 function ValidateYear(id) {
   var box = document.getElementById(id);
   if (!/^\d{4}$/.test(box.value)) {
-    alert('Please enter a year of four digits.');
-    box.focus();
+    if (!yearAlerted) {
+      yearAlerted = true;
+      alert('Please enter a year of four digits.');
+      box.focus();
+    }
     return false;
   }
   return true;

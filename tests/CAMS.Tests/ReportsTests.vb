@@ -173,13 +173,18 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
-    Public Sub ContractorWorkloadGivesEachContractorsShare()
+    Public Sub ContractorWorkloadGivesEachContractorsShareOfTheOpenCases()
+        Dim closed As String = "RPT CLOSED " & Sfx
+        Dim closedId As Object = Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", closed)
+        Db.Exec("insert into cases(stage, status, contractorid) values('SL21', 'CA', @p0), ('OS', 'CL', @p0)", closedId)
         Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         Dim html As String = web.GetPage("Reports/frmPrintContractorWorkload.aspx")
         Dim sl21 As Integer = CInt(web.Text("lblTotSL21")), os As Integer = CInt(web.Text("tblTotOs"))
-        Assert.Equal(Db.Scalar("select count(*) from cases where stage = 'SL21' and contractorid is not null").ToString, sl21.ToString)
-        Assert.Equal(Db.Scalar("select count(*) from cases where stage = 'OS' and contractorid is not null").ToString, os.ToString)
+        Dim open As String = " and contractorid is not null and status not in ('CL', 'CA')"
+        Assert.Equal(Db.Scalar("select count(*) from cases where stage = 'SL21'" & open).ToString, sl21.ToString)
+        Assert.Equal(Db.Scalar("select count(*) from cases where stage = 'OS'" & open).ToString, os.ToString)
         Assert.Equal({Contractor, "2", "1", Format(300 / (sl21 + os), "#,###.00") & "%"}, Row(html, Contractor))
+        Assert.Equal({closed, "0", "0"}, Row(html, closed).Take(3).ToArray)
     End Sub
 
     <Fact>
