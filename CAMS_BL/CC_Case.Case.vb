@@ -17,10 +17,10 @@ Partial Public Class CC_Case
         "wcotherdoc", "wcdescdoc", "comments"}
 
     Private Shared Function CaseColumns() As String()
-        Dim cols As New List(Of String)
-        cols.AddRange(DATE_COLUMNS) : cols.AddRange(MONEY_COLUMNS) : cols.AddRange(ID_COLUMNS)
-        cols.AddRange(KEY_COLUMNS) : cols.AddRange(TEXT_COLUMNS)
-        Return cols.ToArray
+        Dim oCols As New List(Of String)
+        oCols.AddRange(DATE_COLUMNS) : oCols.AddRange(MONEY_COLUMNS) : oCols.AddRange(ID_COLUMNS)
+        oCols.AddRange(KEY_COLUMNS) : oCols.AddRange(TEXT_COLUMNS)
+        Return oCols.ToArray
     End Function
 
     ''' <summary>A dd/MM/yyyy string as a date, or Nothing (NULL) when empty.</summary>
@@ -31,13 +31,13 @@ Partial Public Class CC_Case
 
     ''' <summary>The value of the entity's property for a column, as the column stores it.</summary>
     Private Shared Function ToDb(ByVal prmCase As EC_Case, ByVal prmColumn As String) As Object
-        Dim s As String = Convert.ToString(CallByName(prmCase, prmColumn, CallType.Get)).Trim
-        If Array.IndexOf(TEXT_COLUMNS, prmColumn) >= 0 Then Return s
-        If s = "" Then Return Nothing
-        If Array.IndexOf(DATE_COLUMNS, prmColumn) >= 0 Then Return ToDate(s)
-        If Array.IndexOf(MONEY_COLUMNS, prmColumn) >= 0 Then Return Decimal.Parse(s, CultureInfo.InvariantCulture)
-        If Array.IndexOf(ID_COLUMNS, prmColumn) >= 0 Then Return CInt(s)
-        Return s
+        Dim strValue As String = Convert.ToString(CallByName(prmCase, prmColumn, CallType.Get)).Trim
+        If Array.IndexOf(TEXT_COLUMNS, prmColumn) >= 0 Then Return strValue
+        If strValue = "" Then Return Nothing
+        If Array.IndexOf(DATE_COLUMNS, prmColumn) >= 0 Then Return ToDate(strValue)
+        If Array.IndexOf(MONEY_COLUMNS, prmColumn) >= 0 Then Return Decimal.Parse(strValue, CultureInfo.InvariantCulture)
+        If Array.IndexOf(ID_COLUMNS, prmColumn) >= 0 Then Return CInt(strValue)
+        Return strValue
     End Function
 
     ''' <summary>A stored value as the page shows it: dates dd/MM/yyyy, money with a dot, NULL as "".</summary>
@@ -64,8 +64,8 @@ Partial Public Class CC_Case
         If ds.Tables(0).Rows.Count = 0 Then Return Nothing
         Dim dr As DataRow = ds.Tables(0).Rows(0)
         Dim oCase As New EC_Case
-        For Each col As String In CaseColumns()
-            CallByName(oCase, col, CallType.Let, ToText(dr(col)))
+        For Each strCol As String In CaseColumns()
+            CallByName(oCase, strCol, CallType.Let, ToText(dr(strCol)))
         Next
         oCase.CaseID = ToText(dr("caseid"))
         oCase.Stage = ToText(dr("stage"))
@@ -73,49 +73,49 @@ Partial Public Class CC_Case
         oCase.ChangedBy = ToText(dr("changedby"))
 
         dataBase.Fill(ds, "COESTIMATES", "select e.contractorid, c.companyname, e.datereq, e.daterec, e.newestimate from coestimates e join contractors c on c.contractorid = e.contractorid where e.caseid = @p0 order by c.companyname", oCase.CaseID)
-        Dim lst As New List(Of EC_CoEstimates)
+        Dim oEstimates As New List(Of EC_CoEstimates)
         For Each drEst As DataRow In ds.Tables("COESTIMATES").Rows
-            lst.Add(New EC_CoEstimates With {.ContractorID = drEst("contractorid"), .Name = ToText(drEst("companyname")),
+            oEstimates.Add(New EC_CoEstimates With {.ContractorID = drEst("contractorid"), .Name = ToText(drEst("companyname")),
                     .DateReq = ToText(drEst("datereq")), .DateRec = ToText(drEst("daterec")), .NewEstimate = ToText(drEst("newestimate"))})
         Next
-        If lst.Count > 0 Then oCase.CoEstimates = lst.ToArray
+        If oEstimates.Count > 0 Then oCase.CoEstimates = oEstimates.ToArray
         Return oCase
     End Function
 
     ''' <summary>Adds the case and its estimates; the new case id goes into prmCase.CaseID.</summary>
     Public Function SaveCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
-        Dim cols() As String = CaseColumns()
-        Dim values As New List(Of Object)
-        Dim marks As New List(Of String)
-        For Each col As String In cols
-            marks.Add("@p" & values.Count) : values.Add(ToDb(prmCase, col))
+        Dim strCols() As String = CaseColumns()
+        Dim oValues As New List(Of Object)
+        Dim oMarks As New List(Of String)
+        For Each strCol As String In strCols
+            oMarks.Add("@p" & oValues.Count) : oValues.Add(ToDb(prmCase, strCol))
         Next
-        Dim strSql As String = "insert into cases (" & String.Join(", ", cols) & ", addedby) values (" & String.Join(", ", marks) &
-            ", @p" & values.Count & ") returning caseid"
-        values.Add(prmCase.AddedBy)
-        Return WriteCase(prmCase, strSql, values, prmMessage)
+        Dim strSql As String = "insert into cases (" & String.Join(", ", strCols) & ", addedby) values (" & String.Join(", ", oMarks) &
+            ", @p" & oValues.Count & ") returning caseid"
+        oValues.Add(prmCase.AddedBy)
+        Return WriteCase(prmCase, strSql, oValues, prmMessage)
     End Function
 
     ''' <summary>Writes the case and replaces its estimates; "NOEXISTS" when there is no such case.</summary>
     Public Function UpdateCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
-        Dim values As New List(Of Object)
-        Dim sets As New List(Of String)
-        For Each col As String In CaseColumns()
-            sets.Add(col & " = @p" & values.Count) : values.Add(ToDb(prmCase, col))
+        Dim oValues As New List(Of Object)
+        Dim oSets As New List(Of String)
+        For Each strCol As String In CaseColumns()
+            oSets.Add(strCol & " = @p" & oValues.Count) : oValues.Add(ToDb(prmCase, strCol))
         Next
-        Dim n As Integer = values.Count
-        Dim strSql As String = "update cases set " & String.Join(", ", sets) & ", changedby = @p" & n & ", datechanged = now() where upper(caseid) = upper(@p" & n + 1 & ") returning caseid"
-        values.Add(prmCase.ChangedBy) : values.Add(prmCase.CaseID)
-        Return WriteCase(prmCase, strSql, values, prmMessage)
+        Dim nCount As Integer = oValues.Count
+        Dim strSql As String = "update cases set " & String.Join(", ", oSets) & ", changedby = @p" & nCount & ", datechanged = now() where upper(caseid) = upper(@p" & nCount + 1 & ") returning caseid"
+        oValues.Add(prmCase.ChangedBy) : oValues.Add(prmCase.CaseID)
+        Return WriteCase(prmCase, strSql, oValues, prmMessage)
     End Function
 
     ' Runs the insert or update of the case (returning its id; none: "NOEXISTS"), then sets its stage and
     ' replaces its estimates, in one transaction.
-    Private Function WriteCase(ByVal prmCase As EC_Case, ByVal strSql As String, ByVal values As List(Of Object), ByRef prmMessage As String) As Boolean
+    Private Function WriteCase(ByVal prmCase As EC_Case, ByVal strSql As String, ByVal oValues As List(Of Object), ByRef prmMessage As String) As Boolean
         Try
             Using oConn As NpgsqlConnection = dataBase.GetConnection()
                 Using oTrans As NpgsqlTransaction = oConn.BeginTransaction()
-                    Dim oCaseId As Object = dataBase.CreateCommand(oConn, strSql, values.ToArray).ExecuteScalar()
+                    Dim oCaseId As Object = dataBase.CreateCommand(oConn, strSql, oValues.ToArray).ExecuteScalar()
                     If oCaseId Is Nothing Then
                         prmMessage = "NOEXISTS"
                         Return False

@@ -24,13 +24,13 @@ Partial Public Class CC_Case
         Using oConn As NpgsqlConnection = dataBase.GetConnection()
             Dim oTran As NpgsqlTransaction = oConn.BeginTransaction()
             Try
-                Dim doc As New XmlDocument
-                doc.LoadXml(prmXml)
+                Dim oDoc As New XmlDocument
+                oDoc.LoadXml(prmXml)
                 Dim nLogId As Integer = CInt(dataBase.CreateCommand(oConn, "insert into importlog(filename, total, userid, login) values(@p0, @p1, @p2, @p3) returning logimportid", prmFileName, prmRows, prmUserId, prmLogin).ExecuteScalar())
                 Dim nAdded, nUpdated As Integer
                 Dim nFailed As Integer = prmInvalid
-                For Each row As XmlElement In doc.SelectNodes("/ROOT/TABLA")
-                    If Not ImportRow(oConn, nLogId, row, prmLogin, nAdded, nUpdated) Then nFailed += 1
+                For Each oRow As XmlElement In oDoc.SelectNodes("/ROOT/TABLA")
+                    If Not ImportRow(oConn, nLogId, oRow, prmLogin, nAdded, nUpdated) Then nFailed += 1
                 Next
                 dataBase.CreateCommand(oConn, "update importlog set added = @p1, updated = @p2, failed = @p3 where logimportid = @p0", nLogId, nAdded, nUpdated, nFailed).ExecuteNonQuery()
                 oTran.Commit()
@@ -52,43 +52,43 @@ Partial Public Class CC_Case
     End Function
 
     ' Notes a value of the row that names nothing known under the error.
-    Private Shared Sub CheckKnown(ByVal oValue As Object, ByVal strGiven As String, ByVal nErrorId As Integer, ByVal lstErrors As List(Of Integer))
-        If oValue Is Nothing AndAlso strGiven <> "" AndAlso Not lstErrors.Contains(nErrorId) Then lstErrors.Add(nErrorId)
+    Private Shared Sub CheckKnown(ByVal oValue As Object, ByVal strGiven As String, ByVal nErrorId As Integer, ByVal oErrors As List(Of Integer))
+        If oValue Is Nothing AndAlso strGiven <> "" AndAlso Not oErrors.Contains(nErrorId) Then oErrors.Add(nErrorId)
     End Sub
 
     ' Logs the row as not stored for each error, under its case id (or its NI number when it has none).
-    Private Shared Sub LogImportErrors(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal row As XmlElement, ByVal lstErrors As List(Of Integer))
-        Dim strCaseId As String = row.GetAttribute("CASEID").Trim.ToUpper
-        For Each nErrorId As Integer In lstErrors
+    Private Shared Sub LogImportErrors(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal oRow As XmlElement, ByVal oErrors As List(Of Integer))
+        Dim strCaseId As String = oRow.GetAttribute("CASEID").Trim.ToUpper
+        For Each nErrorId As Integer In oErrors
             dataBase.CreateCommand(oConn, "insert into importlogerrors(logimportid, errorid, description, caseid) values(@p0, @p1, @p2, @p3)",
-                                   nLogId, nErrorId, ImportErrors(nErrorId), If(strCaseId = "", row.GetAttribute("APPLIDN").Trim, strCaseId)).ExecuteNonQuery()
+                                   nLogId, nErrorId, ImportErrors(nErrorId), If(strCaseId = "", oRow.GetAttribute("APPLIDN").Trim, strCaseId)).ExecuteNonQuery()
         Next
     End Sub
 
     ' Stores one row; False (with its errors logged) when it names something unknown or the database refuses it.
-    Private Function ImportRow(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal row As XmlElement, ByVal prmLogin As String, ByRef nAdded As Integer, ByRef nUpdated As Integer) As Boolean
+    Private Function ImportRow(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal oRow As XmlElement, ByVal prmLogin As String, ByRef nAdded As Integer, ByRef nUpdated As Integer) As Boolean
         Dim oRowValues As New Dictionary(Of String, String)
-        For Each oAttr As XmlAttribute In row.Attributes
+        For Each oAttr As XmlAttribute In oRow.Attributes
             oRowValues(oAttr.Name) = oAttr.Value.Trim
         Next
-        Dim lstErrors As New List(Of Integer)
+        Dim oErrors As New List(Of Integer)
         Dim oHA As Object = ImportLookUp(oConn, "select userid from users where accessgroup = 'HA' and upper(abbreviation) = upper(@p0)", oRowValues("HA"))
-        CheckKnown(oHA, oRowValues("HA"), 1, lstErrors)
+        CheckKnown(oHA, oRowValues("HA"), 1, oErrors)
         Dim oGO As Object = ImportLookUp(oConn, "select grantofficeid from grantoffices where upper(grantofficeid) = upper(@p0)", oRowValues("GO"))
-        CheckKnown(oGO, oRowValues("GO"), 2, lstErrors)
+        CheckKnown(oGO, oRowValues("GO"), 2, oErrors)
         Dim strGrantTypeSql As String = "select granttypeid from granttypes where upper(granttypeid) = upper(@p0)"
         Dim oGrantType As Object = ImportLookUp(oConn, strGrantTypeSql, oRowValues("GTYPE"))
-        CheckKnown(oGrantType, oRowValues("GTYPE"), 3, lstErrors)
+        CheckKnown(oGrantType, oRowValues("GTYPE"), 3, oErrors)
         Dim oSGrantType As Object = ImportLookUp(oConn, strGrantTypeSql, oRowValues("SGTYPE"))
-        CheckKnown(oSGrantType, oRowValues("SGTYPE"), 3, lstErrors)
+        CheckKnown(oSGrantType, oRowValues("SGTYPE"), 3, oErrors)
         Dim oContractor As Object = ImportLookUp(oConn, "select min(contractorid) from contractors where upper(companyname) = upper(@p0)", oRowValues("CONTRACTORNAME"))
-        CheckKnown(oContractor, oRowValues("CONTRACTORNAME"), 4, lstErrors)
+        CheckKnown(oContractor, oRowValues("CONTRACTORNAME"), 4, oErrors)
         Dim oStatus As Object = ImportLookUp(oConn, "select idsequence from casestatus where idsequence = upper(@p0)", oRowValues("STATUS"))
-        CheckKnown(oStatus, oRowValues("STATUS"), 5, lstErrors)
+        CheckKnown(oStatus, oRowValues("STATUS"), 5, oErrors)
         Dim oReason As Object = ImportLookUp(oConn, "select idsequence from reasons where upper(idsequence) = upper(@p0)", oRowValues("REASONCODE"))
-        CheckKnown(oReason, oRowValues("REASONCODE"), 6, lstErrors)
-        If lstErrors.Count > 0 Then
-            LogImportErrors(oConn, nLogId, row, lstErrors)
+        CheckKnown(oReason, oRowValues("REASONCODE"), 6, oErrors)
+        If oErrors.Count > 0 Then
+            LogImportErrors(oConn, nLogId, oRow, oErrors)
             Return False
         End If
 
@@ -117,25 +117,25 @@ Partial Public Class CC_Case
                 ImportAmount(oRowValues("CGRANT")), ImportAmount(oRowValues("SOVCOST")), ImportAmount(oRowValues("SCGRANT")), ImportDate(oRowValues("CANCDATE")), oRowValues("COMMENT"), prmLogin}
             Dim strSql As String
             If oOldComp Is Nothing Then
-                Dim lstParams As New List(Of String)
+                Dim oParams As New List(Of String)
                 For i As Integer = 0 To ImportColumns.Length
-                    lstParams.Add("@p" & i)
+                    oParams.Add("@p" & i)
                 Next
-                If strCaseId = "" Then lstParams(0) = "default"
-                strSql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", lstParams) & ") returning caseid"
+                If strCaseId = "" Then oParams(0) = "default"
+                strSql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", oParams) & ") returning caseid"
             Else
-                Dim lstSets As New List(Of String)
+                Dim oSets As New List(Of String)
                 For i As Integer = 1 To ImportColumns.Length - 1
-                    lstSets.Add(ImportColumns(i) & " = @p" & i)
+                    oSets.Add(ImportColumns(i) & " = @p" & i)
                 Next
-                strSql = "update cases set " & String.Join(", ", lstSets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
+                strSql = "update cases set " & String.Join(", ", oSets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
             End If
             SetStage(oConn, dataBase.CreateCommand(oConn, strSql, oValues).ExecuteScalar().ToString)
             If oOldComp Is Nothing Then nAdded += 1 Else nUpdated += 1
             Return True
         Catch ex As PostgresException
             dataBase.CreateCommand(oConn, "rollback to savepoint importrow").ExecuteNonQuery()
-            LogImportErrors(oConn, nLogId, row, New List(Of Integer) From {If(ex.SqlState = "22001", 7, 8)})
+            LogImportErrors(oConn, nLogId, oRow, New List(Of Integer) From {If(ex.SqlState = "22001", 7, 8)})
             Return False
         End Try
     End Function

@@ -129,7 +129,7 @@ create table if not exists reminders (
   description varchar(50) not null,
   threshold integer not null default 0,
   tttrbrt integer not null default 0,
-  changedby varchar(30), datechanged timestamp
+  datechanged timestamp
 );
 
 -- Clients (key = applicant NI number), their lookups, and reserved generated client ids
@@ -263,17 +263,12 @@ create table if not exists cases (
   addedby varchar(30), dateadded timestamp not null default now(),
   changedby varchar(30), datechanged timestamp
 );
-create index if not exists cases_applidn_idx on cases (applidn);
-create index if not exists cases_ha_idx on cases (ha);
-create index if not exists cases_ta_idx on cases (ta);
 create table if not exists coestimates (
   caseid varchar(10) not null references cases on update cascade on delete cascade,
   contractorid integer not null references contractors,
   datereq date,
   daterec date,
-  amount numeric(12,2),
   newestimate char(1) not null default 'N',
-  assigned char(1) not null default 'N',
   primary key (caseid, contractorid)
 );
 

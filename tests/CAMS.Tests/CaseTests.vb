@@ -39,12 +39,6 @@ Public Class CaseTests
         Return Db.Scalar("insert into cases(" & String.Join(",", cols) & ") values(" & String.Join(",", marks) & ") returning caseid", values.ToArray).ToString
     End Function
 
-    Private Shared Function Login(ByVal user As String, Optional ByVal password As String = "pw") As WebSession
-        Dim web As New WebSession
-        web.Login(user, password)
-        Return web
-    End Function
-
     Private Shared Function OpenCase(ByVal web As WebSession, ByVal caseId As String) As String
         Return web.GetPage("New/frmCase.aspx?action=u&caseid=" & caseId)
     End Function
@@ -66,7 +60,7 @@ Public Class CaseTests
         Dim contractor As String = Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", company).ToString
         Dim nin As String = AddClient()
 
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmCase.aspx")
         Assert.Equal("N", web.Field("ddlStatus"))
         web.Post("hdEvent", "bring_client", "txtApplNIN", nin.ToLower)
@@ -104,7 +98,7 @@ Public Class CaseTests
     Public Sub AnUpdateKeepsTheCommentHistoryWithTheStatusChanges()
         ' an id stored in lower case, which the page writes back upper-cased
         Dim caseId As String = AddCase("caseid", Unique("lc").ToLower, "applidn", AddClient(), "comments", "-- 1/1/2020 - someone --" & vbCrLf & "old note")
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "txtComm_NewComm", "first note", "txtComm_PrevComm", History(web))
         Assert.Equal("The case has been updated successfully", web.Text("lblMessage"))
@@ -125,7 +119,7 @@ Public Class CaseTests
         Dim contractor As Object = Db.Scalar("insert into contractors(companyname) values('Del Co') returning contractorid")
         Dim caseId As String = AddCase("applidn", AddClient())
         Db.Exec("insert into coestimates(caseid, contractorid) values(@p0, @p1)", caseId, contractor)
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "hdAction", "D")
         Assert.Equal("The case has been deleted successfully", web.Text("lblMessage"))
@@ -137,7 +131,7 @@ Public Class CaseTests
     Public Sub ATAOpeningANewCaseIsDenied()
         Dim ta As String = Unique("t")
         Db.AddUser(ta, "pw", "TA")
-        Dim web As WebSession = Login(ta)
+        Dim web As WebSession = WebSession.LoggedIn(ta, "pw")
         web.GetPage("New/frmCase.aspx")
         Assert.Equal("Access Denied", web.Text("lblMessage"))
     End Sub
@@ -150,7 +144,7 @@ Public Class CaseTests
         Dim own As String = AddCase("applidn", AddClient(), "ha", ha, "stage", "APP")
         Dim others As String = AddCase("applidn", AddClient(), "ha", other, "stage", "APP")
         Dim taStage As String = AddCase("applidn", AddClient(), "ha", ha, "stage", "SL21")
-        Dim web As WebSession = Login(haLogin)
+        Dim web As WebSession = WebSession.LoggedIn(haLogin, "pw")
 
         OpenCase(web, own)
         Assert.False(IsDisabled(web, "ddlVisit_GT"))
@@ -175,7 +169,7 @@ Public Class CaseTests
     <Fact>
     Public Sub TheCompletionPaidDateClosesTheCaseUnlessCancelled()
         Dim caseId As String = AddCase("applidn", AddClient())
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "txtWC_CompPaid", Day(0))
         Assert.Equal("CL|COMP", Db.Scalar("select status || '|' || stage from cases where caseid = @p0", caseId))
@@ -194,7 +188,7 @@ Public Class CaseTests
         Dim caseId As String = AddCase("applidn", AddClient(), "granttypeid", "DFG", "ogsgranttypeid", "MW",
             "ogccontact", Date.Today.AddDays(-60), "ogcvisited", Date.Today.AddDays(-10), "ogamdsche", Date.Today.AddDays(5),
             "appaproval", Date.Today.AddDays(-20), "wccomp", Date.Today)
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, caseId)
         Assert.Equal(Day(-60 + 28), web.Field("txtVisit_VisitTarget"))
         Assert.Equal("N", web.Field("txtPMFirst"))
@@ -212,7 +206,7 @@ Public Class CaseTests
         Dim pairs() As Object = {"applidn", AddClient(), "granttypeid", "DFG", "ogccontact", Date.Today.AddDays(-35), "appaproval", Date.Today.AddDays(-40)}
         Dim withReminders As String = AddCase(pairs.Concat({"reminder", "1"}).ToArray)
         Dim without As String = AddCase(pairs.Concat({"reminder", "0"}).ToArray)
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, withReminders)
         Dim list As String = web.Text("dlReminders")
         Assert.Contains("Visit due " & Day(-7), list)
@@ -233,7 +227,7 @@ Public Class CaseTests
         Dim nin As String = AddClient()
         Dim caseId As String = AddCase("applidn", nin, "ha", ha, "ta", ta, "appaproval", Date.Today.AddDays(-3), "stage", "APQ")
 
-        Dim web As WebSession = Login(haLogin)
+        Dim web As WebSession = WebSession.LoggedIn(haLogin, "pw")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "txtFA_Issued", Day(0))
         Assert.Equal("SL21", Db.Scalar("select stage from cases where caseid = @p0", caseId))
@@ -243,7 +237,7 @@ Public Class CaseTests
         Assert.Matches("(?m)^Cc: .*" & manager & "@example.org", sent(0))
         Assert.Contains("Client's Surname: SURN" & nin, sent(0))
 
-        web = Login(taLogin)
+        web = WebSession.LoggedIn(taLogin, "pw")
         OpenCase(web, caseId)
         web.Post("hdEvent", "save", "txtFA_Issued", "")
         sent = Mails("Case unlocked: " & caseId)
@@ -259,7 +253,7 @@ Public Class CaseTests
         Next
         Dim caseId As String = AddCase("applidn", AddClient())
         Db.Exec("insert into coestimates(caseid, contractorid, datereq) values(@p0, @p1, current_date), (@p0, @p2, current_date - 1)", caseId, CInt(ids(0)), CInt(ids(1)))
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         OpenCase(web, caseId)
         ' the second row (by company name): into the editor, then chosen for the SL21
         web.Post("hdEvent", "selrow", "hdRowId", "1")
@@ -281,7 +275,7 @@ Public Class CaseTests
     <Fact>
     Public Sub ThePopUpsChoicesComeBackIntoThePage()
         Dim nin As String = AddClient()
-        Dim web As WebSession = Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("New/frmCase.aspx")
         Dim architect As String = Db.Scalar("insert into professionals(name, surname, profession) values('NEW', @p0, 'ARCH') returning professionalid", Unique("A")).ToString
         Dim contractor As String = Db.Scalar("insert into contractors(companyname) values(@p0) returning contractorid", Unique("NEWCO ")).ToString
@@ -305,7 +299,7 @@ Public Class CaseTests
         Const ARCHITECT As String = "(select controlid from controls where controlname = 'pnlArchitect')"
         Db.Exec("delete from controlaccess where accessgroup = 'AO' and controlid = " & ARCHITECT)
         Try
-            Dim web As WebSession = Login(ao)
+            Dim web As WebSession = WebSession.LoggedIn(ao, "pw")
             OpenCase(web, caseId)
             Assert.Equal("10111111", web.Field("hdAccess"))
             Assert.True(IsDisabled(web, "ddlArch_Arch"))

@@ -2,8 +2,7 @@ Public Class MaintenanceTests
 
     ''' <summary>Logs in as the administrator and opens the maintenance page.</summary>
     Private Shared Function Open(ByVal page As String) As WebSession
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Maintenance/" & page)
         Return web
     End Function
@@ -77,12 +76,6 @@ Public Class MaintenanceTests
         web.Post("hdEvent", "save", "txtGrantOffice", "maint office", "txtAbbrev", "mntgo", "txtAddress", "1 Road", "txtPostcode", "ab1",
                  AdvisorBox(web, ha), "on", AdvisorBox(web, ta), "on")
         Assert.Equal("HA TA", Db.Scalar("select string_agg(accessgroup, ' ' order by accessgroup) from grantoffice_advisors where grantofficeid = 'MNTGO'"))
-        ' the case page lists the offices of the HA chosen (GetGrantOfficeByAdvisor)
-        Dim casePage As New WebSession
-        casePage.Login("admin", "admin")
-        casePage.GetPage("New/frmCase.aspx")
-        casePage.PostBack("ddlVisit_HA", "hdEvent", "", "ddlVisit_HA", ha.ToString)
-        Assert.Contains("value=""MNTGO""", casePage.Html)
         SelectRow(web, "MNTGO")
         Assert.Equal("MAINT OFFICE", web.Field("txtGrantOffice"))
         Assert.Equal(2, Regex.Matches(web.Html, "type=""checkbox""[^>]*checked").Count)

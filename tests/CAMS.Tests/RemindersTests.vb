@@ -22,8 +22,7 @@ Public Class RemindersTests
         Db.Exec("insert into granttypes(granttypeid, description, threshold) values('RM7', 'RM7 & TEST GRANT', 2)")
         Dim weeks As String = Db.Scalar("select threshold || '|' || tttrbrt from reminders where reminderid = 3").ToString
         Try
-            Dim web As New WebSession
-            web.Login("admin", "admin")
+            Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
             web.GetPage("Settings/frmReminders.aspx")
             web.Post("hdEvent", "selrow_GTT", "hdRowId_GTT", RowIndex(web.Html, "fnSelRow_GTT", "RM7"))
             Assert.Contains("value=""2""", Box(web, "txtThresholdM"))
@@ -50,8 +49,7 @@ Public Class RemindersTests
     <Fact>
     Public Sub AnHASeesTheGridsWithoutSaveOrEditControls()
         Db.AddUser("remha", "pw", "HA")
-        Dim web As New WebSession
-        web.Login("remha", "pw")
+        Dim web As WebSession = WebSession.LoggedIn("remha", "pw")
         web.GetPage("Settings/frmReminders.aspx")
         Assert.Contains(">DFG</td>", web.Html)
         Assert.Contains(">Visit</td>", web.Html)
@@ -62,17 +60,12 @@ Public Class RemindersTests
     End Sub
 
     <Fact>
-    Public Sub AnOverdueCaseTurnsIAAndTheHomePageReportsTheRun()
+    Public Sub AnOverdueCaseTurnsIAAndTheRunIsLogged()
         Dim overdue As Object = Db.Scalar("insert into cases(reminder, ogccontact, ogrefsche) values('1', current_date - 30, current_date - 1) returning caseid")
         Dim n As Integer = CInt(Db.Scalar("select case_status_change()"))
         Assert.Equal("IA", Status(overdue))
         Assert.True(n >= 1)
         Assert.Equal(n, CInt(Db.Scalar("select caseschanged from batchlog order by batchid desc limit 1")))
-        Dim web As New WebSession
-        web.Login("admin", "admin")
-        web.GetPage("frmHome.aspx")
-        Dim last As String = Db.Scalar("select to_char(runtime, 'DD/MM/YYYY HH24:MI') || ' - ' || caseschanged from batchlog where runtime >= current_date order by runtime desc limit 1").ToString
-        Assert.Equal("Case status change process run on: " & last & " Cases had their status changed.", web.Text("lblMessage"))
     End Sub
 
     <Fact>

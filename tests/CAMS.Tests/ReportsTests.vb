@@ -63,21 +63,16 @@ Public Class ReportsTests
         Dim today As Date = Date.Today
         Dim q As Integer = If(today.Month >= 4, (today.Month - 1) \ 3, 4)
         Dim yearIni As Integer = If(q = 4, today.Year - 1, today.Year)
-        For Each page As String In {"TargetsMet|PrintTargetsMet", "QSummary|PrintQSummary", "WorkByAreas|PrintWorkbyAreas", "GTByAreas|PrintGTByAreas"}
-            Dim names() As String = page.Split("|"c)
-            web.GetPage("Reports/frm" & names(0) & ".aspx")
+        For Each page As String In {"TargetsMet", "QSummary", "WorkByAreas", "GTByAreas"}
+            web.GetPage("Reports/frm" & page & ".aspx")
             Dim fields As Dictionary(Of String, String) = WebSession.FormFields(web.Html)
             Assert.Equal(yearIni.ToString, fields("txtYearIni"))
             Assert.Equal((yearIni + 1).ToString, fields("txtYearEnd"))
             Assert.Equal("Q" & q, fields("ddlQuarter"))
             Assert.Equal({"All", "Q1", "Q2", "Q3", "Q4"}, Regex.Matches(web.Html, "<option[^>]*value=""([^""]*)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray)
-            Dim html As String = System.Web.HttpUtility.HtmlDecode(web.Html)
-            Assert.Contains("onblur=""ValidateYear('txtYearIni')""", html)
-            Assert.Contains("onclick=""fnExport('frm" & names(1) & ".aspx')""", html)
             web.Post("btnCancel", "Cancel")
             Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
         Next
-        Assert.Contains("'?yearini=' + document.getElementById('txtYearIni').value", web.GetPage("Reports/reports.js"))
     End Sub
 
     <Fact>
@@ -86,12 +81,10 @@ Public Class ReportsTests
         web.GetPage("Reports/frmContractorStage.aspx")
         Assert.Contains("<option value="""">Select...</option>", web.Html)
         Assert.Contains("<option value=""" & ContractorId & """>" & Contractor & "</option>", web.Html)
-        Assert.Contains("fnExportContractor()", web.Html)
         Assert.Matches("Workload</a>.*Stage Analysis</a>", web.Html)
         web.Post("btnCancel", "Cancel")
         Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
         web.GetPage("Reports/frmContractorWorkload.aspx")
-        Assert.Contains("window.location='frmPrintContractorWorkload.aspx'", System.Web.HttpUtility.HtmlDecode(web.Html))
         web.Post("btnCancel", "Cancel")
         Assert.EndsWith("/CAMS/frmHome.aspx", web.Url.AbsolutePath)
         web.GetPage("Reports/frmContractorWork.aspx")

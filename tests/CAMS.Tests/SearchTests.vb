@@ -138,8 +138,7 @@ Public Class SearchTests
         Dim normal() As String = {AddCase(Uid(), "N", ha), AddCase(Uid(), "N", ha)}
         Dim immediate As String = AddCase(Uid(), "IA", ha)
         Dim others As String = AddCase(Uid(), "N", Db.AddUser(Uid(), "pw", "HA"))
-        Dim web As New WebSession
-        web.Login(login, "pw")
+        Dim web As WebSession = WebSession.LoggedIn(login, "pw")
         web.GetPage("Search/frmMyCases.aspx?status=N")
         Assert.Equal("Normal", web.Text("lblStatus"))
         AssertShown(web, 2, normal, {immediate, others})

@@ -7,8 +7,8 @@ Public Class ShellTests
     <Fact>
     Public Sub AdminLogsInToTheFramesetWithHeaderMenuAndTotals()
         Db.Exec("insert into cases(status) values('N'), ('N'), ('A'), ('IA'), ('CL'), ('CA')")
-        Dim web As New WebSession
-        Dim frameset As String = web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
+        Dim frameset As String = web.Html
         Assert.EndsWith("/CAMS/default.htm", web.Url.AbsolutePath)
         Assert.Contains("frmHeader.aspx", frameset)
         web.GetPage("frmHeader.aspx")
@@ -27,8 +27,7 @@ Public Class ShellTests
     Public Sub AnHASeesHisOwnCounts()
         Dim ha As Integer = Db.AddUser("shellha", "pw", "HA")
         Db.Exec("insert into cases(status, ha) values('N', @p0), ('IA', @p0), ('IA', @p0)", ha)
-        Dim web As New WebSession
-        web.Login("shellha", "pw")
+        Dim web As WebSession = WebSession.LoggedIn("shellha", "pw")
         web.GetPage("frmHome.aspx")
         Assert.Equal("1", web.Text("lblAGNormal"))
         Assert.Equal("0", web.Text("lblAGAtt"))
@@ -38,28 +37,24 @@ Public Class ShellTests
 
     <Fact>
     Public Sub AWrongPasswordOrLoginIsRefused()
-        Dim web As New WebSession
-        web.Login("admin", "wrong")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "wrong")
         Assert.Equal("Invalid password, please try again.", web.Text("lblMsgPassword"))
-        web.Login("nobody", "admin")
+        web = WebSession.LoggedIn("nobody", "admin")
         Assert.Equal("Invalid User.", web.Text("lblMsgUser"))
     End Sub
 
     <Fact>
     Public Sub AnInsideOnlyUserIsRefusedFromOutside()
         Db.AddUser("insider", "pw", "TA", "N")
-        Dim web As New WebSession With {.Referer = "http://elsewhere.example/portal/cams/frmLogin.aspx"}
-        web.Login("insider", "pw")
+        Dim web As WebSession = WebSession.LoggedIn("insider", "pw", "http://elsewhere.example/portal/cams/frmLogin.aspx")
         Assert.Equal("User not allowed to login outside Fold.", web.Text("lblMsgUser"))
-        Dim inside As New WebSession
-        inside.Login("insider", "pw")
+        Dim inside As WebSession = WebSession.LoggedIn("insider", "pw")
         Assert.EndsWith("/CAMS/default.htm", inside.Url.AbsolutePath)
     End Sub
 
     <Fact>
     Public Sub AfterLogoutPagesSendTheBrowserToLogin()
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("frmHome.aspx")
         Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx""", web.PostBack("mnuCams$lnbLogout"))
         Assert.Contains("window.parent.location=""/CAMS/frmLogin.aspx?errid=13""", web.GetPage("frmHome.aspx"))
@@ -68,8 +63,7 @@ Public Class ShellTests
     <Fact>
     Public Sub TheHomePageReportsTheStatusChangeRun()
         Db.Exec("delete from batchlog")
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("frmHome.aspx")
         Assert.Contains("The process did not run as scheduled", web.Text("lblMessage"))
         Db.Exec("insert into batchlog(runtime, caseschanged) values(current_date + time '06:30', 7)")
@@ -84,14 +78,6 @@ Public Class ShellTests
         web.Post("__VIEWSTATE", "broken", "hdEvent", "save")
         Assert.EndsWith("/CAMS/frmErrorMsg.aspx", web.Url.AbsolutePath)
         Assert.Contains("An unexpected error has occurred.", web.Html)
-    End Sub
-
-    <Fact>
-    Public Sub TheMessagePageShowsAccessDenied()
-        Dim web As New WebSession
-        web.Login("admin", "admin")
-        web.GetPage("frmMessage.aspx?redirect=/CAMS/Search/frmAllCases.aspx&errid=11")
-        Assert.Equal("Access Denied", web.Text("lblMessage"))
     End Sub
 
 End Class

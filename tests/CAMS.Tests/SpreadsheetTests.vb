@@ -19,8 +19,7 @@ Public Class SpreadsheetTests
         Db.Exec("insert into clients(applidn, surname) values('XA900002B', 'Oldfield')")
         Db.Exec("insert into cases(caseid, applidn, status, ha, comments) values('XA9002', 'XA900002B', 'N', @p0, 'before')", ha)
 
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Spreadsheet/frmImport.aspx")
         Assert.Contains("multipart/form-data", web.Html)
         web.Upload("fileField", "import.xls", DataFile("import.xls"), "btnImport", "Import")
@@ -73,8 +72,7 @@ Public Class SpreadsheetTests
 
     <Fact>
     Public Sub TheImportRefusesAnEmptyUploadAFileThatIsNotXlsAndAWrongHeaderRow()
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Spreadsheet/frmImport.aspx")
         Dim logs As Object = Db.Scalar("select count(*) from importlog")
         web.Upload("fileField", "empty.xls", New Byte() {}, "btnImport", "Import")
@@ -92,8 +90,7 @@ Public Class SpreadsheetTests
         Db.Exec("insert into clients(applidn, surname) values('XE900001A', 'Exportsurname') on conflict do nothing")
         Db.Exec("insert into cases(caseid, applidn, status, ogrefnum, dateadded) values('XE9001', 'XE900001A', 'N', 'XE/1', '2001-05-10'), " &
                 "('XE9002', 'XE900001A', 'N', 'XE/2', '2001-08-10'), ('XE9003', 'XE900001A', 'CA', 'XE/3', '2001-06-30')")
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Spreadsheet/frmExportCases.aspx")
         Assert.Contains("frmPrintExportCases.aspx?yearini=", web.Html)
         Dim status As String = web.Field("ddlStatus")
@@ -120,8 +117,7 @@ Public Class SpreadsheetTests
         Dim other As Integer = Db.AddUser("xwtwo", "pw", "HA")
         Db.Exec("insert into cases(caseid, status, stage, ha) values('XW9001', 'N', 'OG', @p0), ('XW9002', 'N', 'SL21', @p0), " &
                 "('XW9003', 'CL', 'APP', @p0), ('XW9004', 'IA', 'OG', @p1)", ha, other)
-        Dim web As New WebSession
-        web.Login("xwone", "pw")
+        Dim web As WebSession = WebSession.LoggedIn("xwone", "pw")
         Assert.Contains("window.open('frmPrintWorkOffline.aspx')", System.Web.HttpUtility.HtmlDecode(web.GetPage("Spreadsheet/frmWorkOffline.aspx")))
         Dim sheet As String = web.GetPage("Spreadsheet/frmPrintWorkOffline.aspx")
         Assert.Contains("&nbsp;XW9001", sheet)

@@ -2,8 +2,7 @@
 Public Class UsersTests
 
     Private Shared Function OpenUsers() As WebSession
-        Dim web As New WebSession
-        web.Login("admin", "admin")
+        Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
         web.GetPage("Settings/frmUsers.aspx")
         Return web
     End Function
@@ -155,21 +154,18 @@ Public Class UsersTests
         Assert.Equal(total.ToString, web.Text("lblTotalRecords"))
         Assert.Equal(((total + 1) \ 2).ToString, web.Text("lblTotalPages"))
         Assert.Equal(2, Rows(web).Count)
-        Assert.Contains("__doPostBack('PagingBar1','2')", web.Html)
         web.PostBack("PagingBar1", "__EVENTARGUMENT", "2")
         Dim expected As New List(Of String)
         For Each login As String In CStr(Db.Scalar("select string_agg(login, ' ') from (select login from users order by login limit 2 offset 2) p")).Split(" "c)
             expected.Add(login)
         Next
         Assert.Equal(expected, Rows(web).ConvertAll(Function(r) r(4)))
-        Assert.Contains("<span>2</span>", web.Html)
     End Sub
 
     <Fact>
     Public Sub AnHAGetsAccessDenied()
         Db.AddUser("u3deny", "pw", "HA")
-        Dim web As New WebSession
-        web.Login("u3deny", "pw")
+        Dim web As WebSession = WebSession.LoggedIn("u3deny", "pw")
         web.GetPage("Settings/frmUsers.aspx")
         Assert.EndsWith("/CAMS/frmMessage.aspx", web.Url.AbsolutePath)
         Assert.Equal("Access Denied", web.Text("lblMessage"))

@@ -57,16 +57,12 @@ Public Class WebSession
         Return Post(all.ToArray)
     End Function
 
-    ''' <summary>A new session logged in as the user.</summary>
-    Public Shared Function LoggedIn(ByVal user As String, ByVal password As String) As WebSession
-        Dim web As New WebSession
-        web.Login(user, password)
+    ''' <summary>A new session that logs in as the user (from the referring page, when given), as the login page's button does.</summary>
+    Public Shared Function LoggedIn(ByVal user As String, ByVal password As String, Optional ByVal referer As String = Nothing) As WebSession
+        Dim web As New WebSession With {.Referer = referer}
+        web.GetPage("frmLogin.aspx")
+        web.Post("txtUser", user, "txtPassword", password, "btnLogon.x", "10", "btnLogon.y", "10")
         Return web
-    End Function
-
-    Public Function Login(ByVal user As String, ByVal password As String) As String
-        GetPage("frmLogin.aspx")
-        Return Post("txtUser", user, "txtPassword", password, "btnLogon.x", "10", "btnLogon.y", "10")
     End Function
 
     Private Function Send(ByVal msg As HttpRequestMessage) As String
