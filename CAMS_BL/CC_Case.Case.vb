@@ -84,29 +84,29 @@ Partial Public Class CC_Case
 
     ''' <summary>Adds the case and its estimates; the new case id goes into prmCase.CaseID.</summary>
     Public Function SaveCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
-        Dim strCols() As String = CaseColumns()
-        Dim oValues As New List(Of Object)
-        Dim oMarks As New List(Of String)
-        For Each strCol As String In strCols
-            oMarks.Add("@p" & oValues.Count) : oValues.Add(ToDb(prmCase, strCol))
-        Next
-        Dim strSql As String = "insert into cases (" & String.Join(", ", strCols) & ", addedby) values (" & String.Join(", ", oMarks) &
-            ", @p" & oValues.Count & ") returning caseid"
+        Dim oValues As List(Of Object) = CaseValues(prmCase)
         oValues.Add(prmCase.AddedBy)
+        Dim strSql As String = "insert into cases (" & String.Join(", ", CaseColumns()) & ", addedby) values (" & dataBase.Params(oValues.Count) & ") returning caseid"
         Return WriteCase(prmCase, strSql, oValues, prmMessage)
     End Function
 
     ''' <summary>Writes the case and replaces its estimates; "NOEXISTS" when there is no such case.</summary>
     Public Function UpdateCase(ByVal prmCase As EC_Case, ByVal prmMode As String, ByRef prmMessage As String) As Boolean
-        Dim oValues As New List(Of Object)
-        Dim oSets As New List(Of String)
-        For Each strCol As String In CaseColumns()
-            oSets.Add(strCol & " = @p" & oValues.Count) : oValues.Add(ToDb(prmCase, strCol))
-        Next
-        Dim nCount As Integer = oValues.Count
-        Dim strSql As String = "update cases set " & String.Join(", ", oSets) & ", changedby = @p" & nCount & ", datechanged = now() where upper(caseid) = upper(@p" & nCount + 1 & ") returning caseid"
-        oValues.Add(prmCase.ChangedBy) : oValues.Add(prmCase.CaseID)
+        Dim oValues As List(Of Object) = CaseValues(prmCase)
+        oValues.Add(prmCase.ChangedBy)
+        Dim strSql As String = "update cases set (" & String.Join(", ", CaseColumns()) & ", changedby) = (" & dataBase.Params(oValues.Count) & "), datechanged = now() " &
+            "where upper(caseid) = upper(@p" & oValues.Count & ") returning caseid"
+        oValues.Add(prmCase.CaseID)
         Return WriteCase(prmCase, strSql, oValues, prmMessage)
+    End Function
+
+    ' The case's values in the order of CaseColumns, as the columns store them.
+    Private Shared Function CaseValues(ByVal prmCase As EC_Case) As List(Of Object)
+        Dim oValues As New List(Of Object)
+        For Each strCol As String In CaseColumns()
+            oValues.Add(ToDb(prmCase, strCol))
+        Next
+        Return oValues
     End Function
 
     ' Runs the insert or update of the case (returning its id; none: "NOEXISTS"), then sets its stage and

@@ -57,11 +57,11 @@ Partial Public Class CC_Case
     End Sub
 
     ' Logs the row as not stored for each error, under its case id (or its NI number when it has none).
-    Private Shared Sub LogImportErrors(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal oRow As XmlElement, ByVal oErrors As List(Of Integer))
-        Dim strCaseId As String = oRow.GetAttribute("CASEID").Trim.ToUpper
+    Private Shared Sub LogImportErrors(ByVal oConn As NpgsqlConnection, ByVal nLogId As Integer, ByVal oRowValues As Dictionary(Of String, String), ByVal oErrors As List(Of Integer))
+        Dim strCaseId As String = oRowValues("CASEID").ToUpper
         For Each nErrorId As Integer In oErrors
             dataBase.CreateCommand(oConn, "insert into importlogerrors(logimportid, errorid, description, caseid) values(@p0, @p1, @p2, @p3)",
-                                   nLogId, nErrorId, ImportErrors(nErrorId), If(strCaseId = "", oRow.GetAttribute("APPLIDN").Trim, strCaseId)).ExecuteNonQuery()
+                                   nLogId, nErrorId, ImportErrors(nErrorId), If(strCaseId = "", oRowValues("APPLIDN"), strCaseId)).ExecuteNonQuery()
         Next
     End Sub
 
@@ -88,14 +88,14 @@ Partial Public Class CC_Case
         Dim oReason As Object = ImportLookUp(oConn, "select idsequence from reasons where upper(idsequence) = upper(@p0)", oRowValues("REASONCODE"))
         CheckKnown(oReason, oRowValues("REASONCODE"), 6, oErrors)
         If oErrors.Count > 0 Then
-            LogImportErrors(oConn, nLogId, oRow, oErrors)
+            LogImportErrors(oConn, nLogId, oRowValues, oErrors)
             Return False
         End If
 
         dataBase.CreateCommand(oConn, "savepoint importrow").ExecuteNonQuery()
         Try
             Dim strApplIdn As String = oRowValues("APPLIDN").ToUpper
-            If ImportLookUp(oConn, "select 1 from clients where upper(applidn) = @p0", strApplIdn) Is Nothing AndAlso strApplIdn <> "" Then
+            If strApplIdn <> "" AndAlso ImportLookUp(oConn, "select 1 from clients where upper(applidn) = @p0", strApplIdn) Is Nothing Then
                 dataBase.CreateCommand(oConn, "insert into clients(applidn, title, surname, name, address, appldob, telephone, addedby) values(@p0, (select min(idsequence) from titles where upper(description) = upper(@p1) or idsequence = upper(@p1)), @p2, @p3, @p4, @p5, @p6, @p7)",
                                        strApplIdn, oRowValues("TITLEDESC"), oRowValues("SURNAME"), oRowValues("NAME"), oRowValues("ADDRESS"), ImportDate(oRowValues("DOB")), oRowValues("TEL"), prmLogin).ExecuteNonQuery()
             End If
@@ -115,27 +115,21 @@ Partial Public Class CC_Case
                 If(oSGrantType Is Nothing, "N", "Y"), oSGrantType, oRowValues("SREFNUM"), ImportDate(oRowValues("APPLICATION")), ImportDate(oRowValues("APPROVED")), ImportDate(oRowValues("REVISED")),
                 oContractor, ImportDate(oRowValues("ONSITE")), ImportDate(oRowValues("COMS")), ImportDate(oRowValues("COMP")), ImportAmount(oRowValues("OVCOST")),
                 ImportAmount(oRowValues("CGRANT")), ImportAmount(oRowValues("SOVCOST")), ImportAmount(oRowValues("SCGRANT")), ImportDate(oRowValues("CANCDATE")), oRowValues("COMMENT"), prmLogin}
+            ' A new case without an id takes the next one; an update sets every column but the id (@p0).
             Dim strSql As String
             If oOldComp Is Nothing Then
-                Dim oParams As New List(Of String)
-                For i As Integer = 0 To ImportColumns.Length
-                    oParams.Add("@p" & i)
-                Next
-                If strCaseId = "" Then oParams(0) = "default"
-                strSql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & String.Join(", ", oParams) & ") returning caseid"
+                strSql = "insert into cases(" & String.Join(", ", ImportColumns) & ", addedby) values(" & If(strCaseId = "", "default", "@p0") & ", " &
+                    dataBase.Params(ImportColumns.Length, 1) & ") returning caseid"
             Else
-                Dim oSets As New List(Of String)
-                For i As Integer = 1 To ImportColumns.Length - 1
-                    oSets.Add(ImportColumns(i) & " = @p" & i)
-                Next
-                strSql = "update cases set " & String.Join(", ", oSets) & ", changedby = @p" & ImportColumns.Length & ", datechanged = now() where upper(caseid) = @p0 returning caseid"
+                strSql = "update cases set (" & String.Join(", ", ImportColumns.Skip(1)) & ", changedby) = (" & dataBase.Params(ImportColumns.Length, 1) & "), " &
+                    "datechanged = now() where upper(caseid) = @p0 returning caseid"
             End If
             SetStage(oConn, dataBase.CreateCommand(oConn, strSql, oValues).ExecuteScalar().ToString)
             If oOldComp Is Nothing Then nAdded += 1 Else nUpdated += 1
             Return True
         Catch ex As PostgresException
             dataBase.CreateCommand(oConn, "rollback to savepoint importrow").ExecuteNonQuery()
-            LogImportErrors(oConn, nLogId, oRow, New List(Of Integer) From {If(ex.SqlState = "22001", 7, 8)})
+            LogImportErrors(oConn, nLogId, oRowValues, New List(Of Integer) From {If(ex.SqlState = "22001", 7, 8)})
             Return False
         End Try
     End Function

@@ -62,7 +62,7 @@ Partial Public Class CC_Client
             End If
             Dim prm As New List(Of Object)(Values(prmClient))
             prm.Add(prmClient.AddedBy)
-            dataBase.Execute("insert into clients (" & CLIENT_COLUMNS & ", addedby) values (" & Params(prm.Count) & ")", prm.ToArray)
+            dataBase.Execute("insert into clients (" & CLIENT_COLUMNS & ", addedby) values (" & dataBase.Params(prm.Count) & ")", prm.ToArray)
             ' A reserved id the client now holds is no longer reserved.
             DeleteGeneratedClientID(prmClient.ApplIDN)
             strError = String.Empty
@@ -87,7 +87,7 @@ Partial Public Class CC_Client
             Dim prm As New List(Of Object)(Values(prmClient))
             prm.Add(prmClient.ChangedBy)
             prm.Add(prmOldId)
-            dataBase.Execute("update clients set (" & CLIENT_COLUMNS & ", changedby) = (" & Params(prm.Count - 1) & "), datechanged = now() where upper(applidn) = upper(@p" & (prm.Count - 1) & ")", prm.ToArray)
+            dataBase.Execute("update clients set (" & CLIENT_COLUMNS & ", changedby) = (" & dataBase.Params(prm.Count - 1) & "), datechanged = now() where upper(applidn) = upper(@p" & (prm.Count - 1) & ")", prm.ToArray)
             strError = String.Empty
             Return True
         Catch ex As Exception
@@ -179,14 +179,6 @@ Partial Public Class CC_Client
             End Select
         Next
         Return result
-    End Function
-
-    Private Function Params(ByVal nCount As Integer) As String
-        Dim names(nCount - 1) As String
-        For i As Integer = 0 To nCount - 1
-            names(i) = "@p" & i
-        Next
-        Return String.Join(", ", names)
     End Function
 
 End Class

@@ -76,6 +76,15 @@ Public Class dataBase
         Return Scalar(strSql, prmValues) IsNot Nothing
     End Function
 
+    ''' <summary>The parameter names of nCount values from @p(nFirst) on, separated by commas: "@p0, @p1, ...".</summary>
+    Public Shared Function Params(ByVal nCount As Integer, Optional ByVal nFirst As Integer = 0) As String
+        Dim strNames(nCount - 1) As String
+        For i As Integer = 0 To nCount - 1
+            strNames(i) = "@p" & (nFirst + i)
+        Next
+        Return String.Join(", ", strNames)
+    End Function
+
     ''' <summary>
     ''' Adds " and <condition>" to a search's where clause when the value is given, the value bound as the
     ''' next parameter, whose number replaces {0} in the condition.

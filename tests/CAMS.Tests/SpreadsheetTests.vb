@@ -38,7 +38,7 @@ Public Class SpreadsheetTests
         Assert.Equal(0L, Db.Scalar("select count(*) from cases where caseid = 'XA9003'"))
     End Sub
 
-    ''' <summary>Sets cell col (0-based) of the case's row in an HTML sheet; Nothing as the case id copies the row with that new id.</summary>
+    ''' <summary>Sets cell col (0-based) of the case's row in an HTML sheet; a new case id (col 0) goes into a copy of the row added after it.</summary>
     Private Shared Function SetCell(ByVal sheet As String, ByVal caseId As String, ByVal col As Integer, ByVal value As String) As String
         Dim row As String = Regex.Match(sheet, "<tr[^>]*>\s*<td>&nbsp;" & caseId & "</td>.*?</tr>", RegexOptions.Singleline).Value
         Dim cell As Match = Regex.Matches(row, "<td>.*?</td>", RegexOptions.Singleline)(col)
