@@ -43,7 +43,7 @@ Public Class DateConfiguration
             fecha = Convert.ToDateTime(strfecha, localeFormat.DateTimeFormat)
             Return fecha
         Catch ex As Exception
-            localeFormat = New CultureInfo("es-PE")
+            localeFormat = CultureInfo.InvariantCulture
             fecha = Convert.ToDateTime(strfecha, localeFormat.DateTimeFormat)
             Return fecha
         End Try

@@ -78,7 +78,7 @@ Public Class frmAllCases
         ' OrElse stops the conversion from running on empty text. Empty text or a value below
         ' 1 resets the page size to 100. This runs on every request, before any handler reads
         ' the box.
-        If txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
+        If txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
             'Inicializar el número por página
             txtRecordsPerPage.Text = "100"
         End If
@@ -145,6 +145,7 @@ Public Class frmAllCases
 
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -248,6 +249,7 @@ Public Class frmAllCases
             ' Clearing ds here makes the Finally block skip Dispose after a failure.
             ds = Nothing
             setNoRecordsFounds(True)
+            Throw
         Finally
             If Not ds Is Nothing Then ds.Dispose()
             ds = Nothing

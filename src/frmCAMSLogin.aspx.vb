@@ -74,13 +74,13 @@ Partial Public Class frmLogin
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     Public Function originator() As String
-        If Not (Request.UrlReferrer Is Nothing) Then
-            originator = Request.UrlReferrer.ToString
+        If Not (Request.Url Is Nothing) Then
+            originator = Request.Url.ToString
         Else : originator = "unknown"
         End If
     End Function

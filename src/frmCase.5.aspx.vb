@@ -388,7 +388,7 @@ Partial Public Class frmCase
                 Dim oSB As New System.Text.StringBuilder
 				' The log below reads ddlStatus and hdStatus, not .Status, so the automatic CL or
 				' N set above is never written to the comments.
-				If ddlStatus.SelectedValue.Trim.Equals("CA") Then
+				If ddlStatus.SelectedValue.Trim.Equals("CA") AndAlso Not hdStatus.Value.Equals("CA") Then
 					' Case status changed... Add to the comments
                     sCaseStatus = ""
 					' hdStatus is treated as the status before this edit. A code not listed here

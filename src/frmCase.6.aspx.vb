@@ -147,6 +147,7 @@ Partial Public Class frmCase
                     End With
                 End If
             Catch ex As Exception
+                Throw
             End Try
         End If
     End Sub

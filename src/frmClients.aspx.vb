@@ -543,7 +543,7 @@ Public Class frmClients
 
                             If .DeedOrganized.Trim = "F" Then
                                 rbFold.Checked = True
-                            ElseIf .DeedOrganized = "C" Then
+                            ElseIf .DeedOrganized.Trim = "C" Then
                                 rbClient.Checked = True
                             Else
                                 rbClient.Checked = False
@@ -663,6 +663,7 @@ Public Class frmClients
                         End With
                     End If
                 Catch ex As Exception
+                    Throw
                 End Try
             End If
         End If

@@ -72,6 +72,7 @@ Public Class frmContractorStage
                 Util.FillDropDownList(ds.Tables(0).DefaultView, Me.ddlContractor, "CONTRACTORID", "COMPANYNAME", True, New System.Web.UI.WebControls.ListItem("Select...", ""))
             End If
         Catch
+            Throw
         End Try
     End Sub
 

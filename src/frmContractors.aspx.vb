@@ -85,7 +85,7 @@ Public Class frmContractors
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
         txtValueWork.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decOK')")
         'defines records per page value
-        If (txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1) Then
+        If (txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1) Then
             txtRecordsPerPage.Text = "100"
         End If
 
@@ -221,6 +221,7 @@ Public Class frmContractors
         Catch ex As Exception
             objResults = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
 
     End Sub
@@ -283,6 +284,8 @@ Public Class frmContractors
         If (Not (objNewContractor Is Nothing)) Then
             If (objContractor.SaveContractor(objNewContractor, nId)) Then
                 btnAdd_Click() : RefreshResults(Me.FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))
+            Else
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             End If
         End If
     End Sub
@@ -298,8 +301,10 @@ Public Class frmContractors
             If (Not objContractor.UpdateContractor(objNewContractor, nId)) Then
                 If nId = "NOEXISTS" Then
                 End If
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             Else
-                RefreshResults(Me.FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))
+                hdEvent.Value = ""
+                RefreshResults(PagingBar1.CurrentPage, CType(Me.txtRecordsPerPage.Text, Integer))
                 If (Not hdRowId.Value.Trim.Equals(String.Empty)) Then
                     SelectRow(CType(hdRowId.Value, Integer))
                     ShowItem(CType(hdRowId.Value, Integer))
@@ -320,6 +325,7 @@ Public Class frmContractors
             Else
                 If nId = "NOEXISTS" Then
                 End If
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             End If
         End If
     End Sub

@@ -79,6 +79,7 @@ Public Class frmExportCases
                 Util.FillDropDownList(ds.Tables("QUARTERS").DefaultView, ddlQuarter, "IDSEQUENCE", "IDSEQUENCE", True, "All")
             End If
         Catch
+            Throw
         End Try
     End Sub
 

@@ -87,6 +87,7 @@ Public Class frmGTByAreas
                 Util.FillDropDownList(ds.Tables("QUARTERS").DefaultView, Me.ddlQuarter, "IDSEQUENCE", "IDSEQUENCE", True, "All")
             End If
         Catch
+            Throw
         End Try
     End Sub
 

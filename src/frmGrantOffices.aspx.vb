@@ -94,7 +94,7 @@ Public Class frmGrantOffices
         lblValAbbrev.Visible = False
 
         ' Assign the number of recors per page 
-        If txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
+        If txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
             txtRecordsPerPage.Text = "100"
         End If
 
@@ -205,6 +205,7 @@ Public Class frmGrantOffices
         Catch ex As Exception
             oDSResults = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
 
     End Sub
@@ -446,7 +447,8 @@ Public Class frmGrantOffices
 
         If Not ocEC_GrantOffice Is Nothing Then
             If ocCC_GrantOffice.UpdateGrantOffice(ocEC_GrantOffice, sError) Then
-                RefreshResults(FIRST_PAGE, CInt(txtRecordsPerPage.Text))
+                hdEvent.Value = ""
+                RefreshResults(PagingBar1.CurrentPage, CInt(txtRecordsPerPage.Text))
                 If Not hdRowId.Value.Trim.Equals(String.Empty) Then
                     SelectRow(Convert.ToInt32(Me.hdRowId.Value))
                     ShowItem(Convert.ToInt32(Me.hdRowId.Value))

@@ -50,10 +50,10 @@ Public Class frmGrantTypes
         'Hide the error label for grant type
         lblValAbbrev.Visible = False
 
-        ' OrElse keeps Convert.ToInt32 from running on empty text. An empty or below-1 value
-        ' becomes 100 before any RefreshResults call, so later conversions of this box see at
+        ' OrElse keeps Convert.ToInt32 from running on text that is no integer. Such a value or one
+        ' below 1 becomes 100 before any RefreshResults call, so later conversions of this box see at
         ' least 1.
-        If txtRecordsPerPage.Text.Trim().Equals(String.Empty) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
+        If txtRecordsPerPage.Text.Trim().Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
             'Set the default number (100) of records per page.
             txtRecordsPerPage.Text = "100"
         End If
@@ -170,9 +170,10 @@ Public Class frmGrantTypes
                 setNoRecordsFounds(True)
             End If
         Catch ex As System.Exception
-            ' Any failure while loading shows the no-results panel and reports nothing else.
+            ' Any failure while loading shows the no-results panel and goes on to the error page.
             objData = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
     End Sub
 
@@ -260,12 +261,13 @@ Public Class frmGrantTypes
         Dim sMessage As String
 
         If Not objEGrantType Is Nothing Then
-            ' After the list reloads at page 1, the stored row index is selected again to restore
-            ' the highlight and the fields.
+            ' After the list reloads at its current page, the stored row index is selected again to
+            ' restore the highlight and the fields.
             If objGrantType.UpdateGrantType(objEGrantType, sMessage) Then
+                hdEvent.Value = ""
 
                 'Update list with the new grant type
-                RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
+                RefreshResults(PagingBar1.CurrentPage, Convert.ToInt32(txtRecordsPerPage.Text))
 
                 'Select modified row and show item.
                 If Not hdRowId.Value.Trim().Equals(String.Empty) Then

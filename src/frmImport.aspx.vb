@@ -92,6 +92,7 @@ Public Class frmImport
                 lblMsgImport.Text = "Please select a file to import."
             End If
         Catch eX As Exception
+            Throw
         End Try
     End Sub
 

@@ -134,7 +134,7 @@ Public Class frmMyCases
 
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
 
-        If (txtRecordsPerPage.Text.Trim.Equals(String.Empty)) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
+        If (txtRecordsPerPage.Text.Trim.Equals(String.Empty)) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
             txtRecordsPerPage.Text = "100"
         End If
 
@@ -235,6 +235,7 @@ Public Class frmMyCases
         Catch ex As Exception
             ds = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
 
     End Sub

@@ -198,8 +198,8 @@ Public Class frmPrintAllCases
             Else
                 lblStatus.Text = "All"
             End If
-            ' If GetCases throws, the grid is still bound in Finally, but to Nothing, so the
-            ' download is produced without rows instead of an error page.
+            ' If GetCases throws, the grid is still bound in Finally, but to Nothing, and the
+            ' error goes on to the error page.
             Try
                 With allcaseparams
                     oCases = cases.GetCases(0, 0, .IsFromMyCases, .CaseId, .RefNum, .SimRefNum, .GT, .SimGT, .Surname, .Address, .Postcode, .Status, .GO, .Stage, .HA, .TA, .Contractor)
@@ -207,6 +207,7 @@ Public Class frmPrintAllCases
                 End With
             Catch ex As Exception
                 oCases = Nothing
+                Throw
             Finally
                 dgResults.DataSource = oCases
                 dgResults.DataBind()

@@ -70,13 +70,16 @@ Public Class frmPrintContractorWorkload
 
         Catch ex As Exception
             dsWork = Nothing
+            Throw
         Finally
-            ' The grid is bound in Finally, so binding runs even when loading failed. The totals
-            ' are read from the first row of the second table.
-            dgContractors.DataSource = dsWork
-            dgContractors.DataBind()
-            lblTotSL21.Text = dsWork.Tables(1).Rows(0)("TOTSL21").ToString
-            tblTotOs.Text = dsWork.Tables(1).Rows(0)("TOTOS").ToString
+            ' The grid is bound in Finally once the data has loaded; a failure goes on to the error
+            ' page. The totals are read from the first row of the second table.
+            If Not dsWork Is Nothing Then
+                dgContractors.DataSource = dsWork
+                dgContractors.DataBind()
+                lblTotSL21.Text = dsWork.Tables(1).Rows(0)("TOTSL21").ToString
+                tblTotOs.Text = dsWork.Tables(1).Rows(0)("TOTOS").ToString
+            End If
         End Try
     End Sub
     ''' <summary>

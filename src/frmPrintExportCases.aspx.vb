@@ -80,6 +80,7 @@ Public Class frmPrintExportCases
 
         Catch ex As Exception
             ExportCases = Nothing
+            Throw
         Finally
             dgResults.DataSource = ExportCases
             dgResults.DataBind()

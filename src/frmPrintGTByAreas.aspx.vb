@@ -110,7 +110,7 @@ Public Class frmPrintGTByAreas
     ''' <summary>
     ''' Writes each row of the first table in the data set as an HTML row, one cell per column. No
     ''' header row is written. The literal is set only after the whole table is built, so a Nothing
-    ''' data set or any exception leaves it empty.
+    ''' data set leaves it empty; an exception goes on to the error page.
     ''' </summary>
     Private Sub DisplaySummWorkload()
         Dim myDataSet As DataSet
@@ -136,13 +136,13 @@ Public Class frmPrintGTByAreas
                 litSummWorkload.Text = myTable.ToString
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing
-    ''' or on an exception.
+    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing;
+    ''' an exception goes on to the error page.
     ''' </summary>
     Private Sub DisplayGTonSL21(ByVal strFecIni As String, ByVal strFecEnd As String)
         Dim myDataSet As DataSet
@@ -168,13 +168,13 @@ Public Class frmPrintGTByAreas
                 litGTSL21.Text = myTable.ToString
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing
-    ''' or on an exception.
+    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing;
+    ''' an exception goes on to the error page.
     ''' </summary>
     Private Sub DisplayGTonSite(ByVal strFecIni As String, ByVal strFecEnd As String)
         Dim myDataSet As DataSet
@@ -200,13 +200,13 @@ Public Class frmPrintGTByAreas
                 litGTOnsite.Text = myTable.ToString
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing
-    ''' or on an exception.
+    ''' Same layout as the summary table, for the given period. The literal stays empty on Nothing;
+    ''' an exception goes on to the error page.
     ''' </summary>
     Private Sub DisplayGTCompOnSite(ByVal strFecIni As String, ByVal strFecEnd As String)
         Dim myDataSet As DataSet
@@ -232,7 +232,7 @@ Public Class frmPrintGTByAreas
                 litGTCompOnsite.Text = myTable.ToString
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class

@@ -139,8 +139,9 @@ Public Class frmPrintSClient
                                 .WIncSup, .WPenCred, .WOthInc)
             End With
         Catch ex As Exception
-            ' A failed search binds Nothing, giving an empty grid instead of an error page.
+            ' A failed search binds Nothing and goes on to the error page.
             dsClients = Nothing
+            Throw
         Finally
             dgResults.DataSource = dsClients
             dgResults.DataBind()

@@ -105,12 +105,12 @@ Public Class frmPrintTargetsMet
 
         Dim dsResults As DataSet
         Dim oTargetsMet As New CAMS_REPORTS.CC_TargetsMet
-        ' On any error the grid is bound to Nothing and renders no rows. The completion grid is
-        ' still filled afterwards.
+        ' On any error the grid is bound to Nothing and the error goes on to the error page.
         Try
             dsResults = oTargetsMet.GetAppTargets(prmDateIni, prmDateEnd)
         Catch ex As Exception
             dsResults = Nothing
+            Throw
         Finally
             dgApp.DataSource = dsResults
             dgApp.DataBind()
@@ -126,6 +126,7 @@ Public Class frmPrintTargetsMet
             dsResults = oTargetsMet.GetCOMPTargets(prmDateIni, prmDateEnd)
         Catch ex As Exception
             dsResults = Nothing
+            Throw
         Finally
             dgCOMP.DataSource = dsResults
             dgCOMP.DataBind()

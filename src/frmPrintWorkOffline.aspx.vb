@@ -41,6 +41,7 @@ Public Class frmPrintWorkOffline
             resultsDs = caseObj.GetWorkOffline(usr.UserID, usr.AccessGroup)
         Catch ex As Exception
             resultsDs = Nothing
+            Throw
         Finally
             Me.dgResults.DataSource = resultsDs
             Me.dgResults.DataBind()

@@ -105,14 +105,15 @@ Public Class frmPrintWorkbyAreas
 
         Dim dsResults As DataSet
         Dim oWorkByAreas As New CAMS_REPORTS.CC_WorkByAreas
-        ' Any error from the query leaves dsResults as Nothing, and the Finally block still hands
-        ' it to CreateTable.
+        ' Any error from the query leaves dsResults as Nothing and goes on to the error page; the
+        ' Finally block hands only loaded data to CreateTable.
         Try
             dsResults = oWorkByAreas.GetWorkbyAreas(prmDateIni, prmDateEnd)
         Catch ex As Exception
             dsResults = Nothing
+            Throw
         Finally
-            CreateTable(dsResults)
+            If Not dsResults Is Nothing Then CreateTable(dsResults)
         End Try
 
     End Sub

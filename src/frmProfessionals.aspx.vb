@@ -66,7 +66,7 @@ Public Class frmProfessionals
         End If
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
 
-        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then Me.txtRecordsPerPage.Text = "100"
+        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then Me.txtRecordsPerPage.Text = "100"
         If IsPostBack = False Then
             Me.LoadDropDownLists()
             hdAction.Value = "I"
@@ -176,6 +176,7 @@ Public Class frmProfessionals
         Catch ex As Exception
             ds = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
     End Sub
 
@@ -234,6 +235,8 @@ Public Class frmProfessionals
             If oCC_Professional.SaveProfessional(oProperties, sErrorID) Then
                 Me.btnAdd_Click()
                 RefreshResults(FIRST_PAGE, Convert.ToInt32(txtRecordsPerPage.Text))
+            Else
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             End If
         End If
     End Sub
@@ -246,8 +249,10 @@ Public Class frmProfessionals
             If Not oCC_Professional.UpdateProfessional(oProperties, sErrorID) Then
                 If sErrorID = "NOEXISTS" Then
                 End If
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             Else
-                RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
+                hdEvent.Value = ""
+                RefreshResults(PagingBar1.CurrentPage, Convert.ToInt32(txtRecordsPerPage.Text))
                 If Not hdRowId.Value.Trim.Equals(String.Empty) Then
                     SelectRow(Convert.ToInt32(hdRowId.Value))
                     ShowItem(Convert.ToInt32(hdRowId.Value))
@@ -268,6 +273,7 @@ Public Class frmProfessionals
             If Not oCC_Professional.DeleteProfessional(oProperties, sErrorID) Then
                 If sErrorID = "NOEXISTS" Then
                 End If
+                RedirectToMsgPage("ERROR_UNEXPECTED")
             Else
                 Me.btnAdd_Click()
                 RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
@@ -300,7 +306,7 @@ Public Class frmProfessionals
     End Function
 
     Private Sub dgResults_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles dgResults.ItemDataBound
-        If e.Item.ItemType Then
+        If e.Item.ItemType = ListItemType.Item OrElse e.Item.ItemType = ListItemType.AlternatingItem Then
             e.Item.Cells(0).Text = "<a href=""#"" onclick=""fnSelRow(" + e.Item.ItemIndex.ToString + ")""><img src=""../images/view.gif"" border=0></a>"
             e.Item.Cells(7).Text = "<a href=""#"" onclick=""fnSetProfessional(" + e.Item.Cells(1).Text + ")""><img src=""../images/check.gif"" border=0></a>"
 

@@ -109,7 +109,7 @@ Public Class frmSClient
         Me.txtAppAge.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
         Me.txtMoreLessThan.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decOK')")
 
-        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(Me.txtRecordsPerPage.Text) < 1 Then
+        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(Me.txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(Me.txtRecordsPerPage.Text) < 1 Then
             Me.txtRecordsPerPage.Text = "100"
         End If
 
@@ -324,6 +324,7 @@ Public Class frmSClient
         Catch ex As Exception
             dsclients = Nothing
             setNoRecordsFounds(True)
+            Throw
         End Try
     End Sub
 

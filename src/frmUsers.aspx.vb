@@ -79,7 +79,7 @@ Public Class frmUsers
         Me.lblValAbbrev.Visible = False
         Me.lblValLogin.Visible = False
 
-        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Convert.ToInt32(Me.txtRecordsPerPage.Text) < 1 Then
+        If Me.txtRecordsPerPage.Text.Trim.Equals(String.Empty) OrElse Not Integer.TryParse(Me.txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(Me.txtRecordsPerPage.Text) < 1 Then
             Me.txtRecordsPerPage.Text = "100"
         End If
 
@@ -90,7 +90,7 @@ Public Class frmUsers
         End If
 
         If Page.IsPostBack Then
-            If Me.hdEvent.Value = "save" Then
+            If Me.hdEvent.Value = "save" AndAlso GetUserFromSession().AccessGroup = "MA" Then
                 Me.Save()
             ElseIf Me.hdEvent.Value = "selrow" Then
                 Me.SelectRow(Convert.ToInt32(Me.hdRowId.Value))
@@ -217,6 +217,7 @@ Public Class frmUsers
         Catch ex As Exception
             oUsers = Nothing
             Me.setNoRecordsFounds(True)
+            Throw
         End Try
     End Sub
 
@@ -295,7 +296,8 @@ Public Class frmUsers
                     RedirectToMsgPage(33, "")
                 End If
             Else
-                RefreshResults(FIRST_PAGE, Convert.ToInt32(Me.txtRecordsPerPage.Text))
+                Me.hdEvent.Value = ""
+                RefreshResults(Me.PagingBar1.CurrentPage, Convert.ToInt32(Me.txtRecordsPerPage.Text))
                 If Not Me.hdRowId.Value.Trim.Equals(String.Empty) Then
                     Me.SelectRow(Convert.ToInt32(Me.hdRowId.Value))
                     Me.ShowItem(Convert.ToInt32(Me.hdRowId.Value))
@@ -334,7 +336,7 @@ Public Class frmUsers
             .Abbreviation = Me.txtAbbr.Text.Trim.ToUpper
             .Email = Me.txtEmail.Text.Trim
             .Login = Me.txtLogin.Text.Trim
-            .Password = Util.Encrypt(Me.txtPassword.Text.Trim)
+            .Password = Util.Encrypt(If(Me.txtPassword.Text.Trim = "", Me.hdPassword.Value, Me.txtPassword.Text.Trim))
             .AccessGroup = Me.ddlAccessGroup.SelectedValue
             If chkActNotification.Checked Then
                 .EmailNotif = "Y"

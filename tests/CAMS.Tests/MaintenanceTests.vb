@@ -148,6 +148,28 @@ Public Class MaintenanceTests
     End Sub
 
     <Fact>
+    Public Sub AnUpdateOnALaterPageKeepsItsRecordAndABadPageSizeIsReset()
+        Db.Exec("insert into contractors(companyname) values('MNTPGA'), ('MNTPGB')")
+        Db.Exec("insert into professionals(surname, name, profession) values('MNTPGA', 'A', 'OT'), ('MNTPGB', 'B', 'OT')")
+        Db.Exec("insert into grantoffices(grantofficeid, name) values('MNTPGA', 'MNTPGA'), ('MNTPGB', 'MNTPGB') on conflict do nothing")
+        Dim pages As New Dictionary(Of String, String) From {
+            {"Maintenance/frmContractors.aspx", "hdItemID"}, {"Maintenance/frmProfessionals.aspx", "hdItemID"},
+            {"Maintenance/frmGrantOffices.aspx", "txtAbbrev"}, {"Maintenance/frmGrantTypes.aspx", "txtAbbreviation"}, {"Settings/frmUsers.aspx", "hdItemID"}}
+        For Each page As KeyValuePair(Of String, String) In pages
+            Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
+            web.GetPage(page.Key)
+            web.Post("txtRecordsPerPage", "99999999999")
+            Assert.Equal("100", web.Field("txtRecordsPerPage"))
+            web.Post("txtRecordsPerPage", "1")
+            web.PostBack("PagingBar1", "__EVENTARGUMENT", "2")
+            web.Post("hdEvent", "selrow", "hdRowId", "0")
+            Dim id As String = web.Field(page.Value)
+            web.Post("hdEvent", "save", "txtPassword", web.Field("hdPassword"))
+            Assert.Equal(id, web.Field(page.Value))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub APopUpPicksAProfessionalOrAContractorAndCancelCloses()
         Dim prof As Integer = CInt(Db.Scalar("insert into professionals(surname, name, profession) values('MNTPOP', 'P', 'ARCH') returning professionalid"))
         Dim web As WebSession = Open("frmProfessionals.aspx?event=popup")

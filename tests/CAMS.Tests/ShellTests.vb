@@ -46,7 +46,7 @@ Public Class ShellTests
     <Fact>
     Public Sub AnInsideOnlyUserIsRefusedFromOutside()
         Db.AddUser("insider", "pw", "TA", "N")
-        Dim web As WebSession = WebSession.LoggedIn("insider", "pw", "http://elsewhere.example/portal/cams/frmLogin.aspx")
+        Dim web As WebSession = WebSession.LoggedIn("insider", "pw", WebSession.BaseUrl & "frmLogin.aspx", WebSession.BaseUrl.Replace("127.0.0.1", "localhost") & "frmLogin.aspx")
         Assert.Equal("User not allowed to login outside Fold.", web.Text("lblMsgUser"))
         Dim inside As WebSession = WebSession.LoggedIn("insider", "pw")
         Assert.EndsWith("/CAMS/default.htm", inside.Url.AbsolutePath)

@@ -83,6 +83,9 @@ Public Class UsersTests
         Assert.Equal("new@example.org|AO|admin", Db.Scalar("select concat_ws('|', email, accessgroup, changedby) from users where userid = @p0", id))
         Assert.Equal(CAMS.Util.Encrypt("secret1"), StoredPassword("u3edit"))
         Assert.Equal("new@example.org", web.Field("txtEmail"))
+        web.Post("hdEvent", "save", "txtEmail", "newer@example.org")
+        Assert.Equal("newer@example.org", Db.Scalar("select email from users where userid = @p0", id))
+        Assert.Equal(CAMS.Util.Encrypt("secret1"), StoredPassword("u3edit"))
         web.Post("hdEvent", "add")
         Assert.Equal("", web.Field("txtLogin"))
         Assert.Equal("", web.Field("hdItemID"))
@@ -160,6 +163,19 @@ Public Class UsersTests
             expected.Add(login)
         Next
         Assert.Equal(expected, Rows(web).ConvertAll(Function(r) r(4)))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAnMAUserSavesTheForm()
+        Dim id As Integer = Db.AddUser("u3kept2", "pw", "AO")
+        Db.AddUser("u3notma", "pw", "TA")
+        Dim admin As WebSession = OpenUsers()
+        SelectUser(admin, "u3kept2")
+        Dim other As WebSession = WebSession.LoggedIn("u3notma", "pw")
+        other.Html = admin.Html
+        other.Url = admin.Url
+        other.Post("hdAction", "D", "hdEvent", "save")
+        Assert.Equal(1L, Db.Scalar("select count(*) from users where userid = @p0", id))
     End Sub
 
     <Fact>

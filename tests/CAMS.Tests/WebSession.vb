@@ -57,10 +57,10 @@ Public Class WebSession
         Return Post(all.ToArray)
     End Function
 
-    ''' <summary>A new session that logs in as the user (from the referring page, when given), as the login page's button does.</summary>
-    Public Shared Function LoggedIn(ByVal user As String, ByVal password As String, Optional ByVal referer As String = Nothing) As WebSession
+    ''' <summary>A new session that logs in as the user (from the referring page and at the login address, when given), as the login page's button does.</summary>
+    Public Shared Function LoggedIn(ByVal user As String, ByVal password As String, Optional ByVal referer As String = Nothing, Optional ByVal loginUrl As String = "frmLogin.aspx") As WebSession
         Dim web As New WebSession With {.Referer = referer}
-        web.GetPage("frmLogin.aspx")
+        web.GetPage(loginUrl)
         web.Post("txtUser", user, "txtPassword", password, "btnLogon.x", "10", "btnLogon.y", "10")
         Return web
     End Function
