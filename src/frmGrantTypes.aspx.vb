@@ -50,9 +50,9 @@ Public Class frmGrantTypes
         'Hide the error label for grant type
         lblValAbbrev.Visible = False
 
-        ' OrElse keeps Convert.ToInt32 from running on text that is no integer. Such a value or one
-        ' below 1 becomes 100 before any RefreshResults call, so later conversions of this box see at
-        ' least 1.
+        ' OrElse keeps Convert.ToInt32 from running on text that is not an integer. Such text or a
+        ' value below 1 becomes 100 before any RefreshResults call, so later conversions of this box
+        ' see at least 1.
         If txtRecordsPerPage.Text.Trim().Equals(String.Empty) OrElse Not Integer.TryParse(txtRecordsPerPage.Text, Nothing) OrElse Convert.ToInt32(txtRecordsPerPage.Text) < 1 Then
             'Set the default number (100) of records per page.
             txtRecordsPerPage.Text = "100"
