@@ -693,7 +693,7 @@ Public Class frmGrantOffices
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     '*******************************************************************************

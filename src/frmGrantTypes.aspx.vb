@@ -399,6 +399,7 @@ Public Class frmGrantTypes
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

@@ -105,6 +105,7 @@ Public Class frmImport
         Dim i As Integer
         Dim dDate As DateTime
         Dim sDate As String
+        Dim bSent As Boolean
         Try
             Try
                 oExcel = New Excel.Application
@@ -356,6 +357,7 @@ Public Class frmImport
                     sValue = sbFinal.ToString
                     sbFinal.Length = 0
 
+                    bSent = True
                     EnviarXML(sValue, sFileName, nValid + nInvalid, nInvalid)
 
                     If Not oBook Is Nothing Then
@@ -373,6 +375,7 @@ Public Class frmImport
                 End If
 
             Catch ex As Exception
+                If bSent Then Throw
                 lblMsgImport.Text = "The file can not be read. Please verify that it is a valid Excel file."
             End Try
         Finally

@@ -407,18 +407,21 @@ Public Class frmReminders
     Protected WithEvents lblThresholdRS As System.Web.UI.WebControls.Label
     Protected WithEvents lblThresholdGTT As System.Web.UI.WebControls.Label
     Protected WithEvents lblFooterRS As System.Web.UI.WebControls.Label
+    Private bSaveFailed As Boolean
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         RedirectToHome()
     End Sub
 
     ''' <summary>
     ''' Both grids are saved from their label values. They are then rebound from the business
-    ''' layer, so the grids show what was stored and the selection highlight is cleared.
+    ''' layer, so the grids show what was stored and the selection highlight is cleared. A row that
+    ''' was not stored then sends the user to the error message.
     ''' </summary>
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         saveReminders()
         saveGrantTypes()
         LoadDatagrids()
+        If bSaveFailed Then RedirectToMsgPage(Constants.CONST_ERROR_UNEXPECTED)
     End Sub
     Private Sub saveReminders()
         Dim lblRSw As Label
@@ -427,8 +430,8 @@ Public Class frmReminders
         Dim objReminder As New CC_Reminder
         Dim [rem] As EC_Reminder
         Dim iRowDG As Integer
-        ' Each row is updated in its own Try. A row that fails to parse or update is skipped
-        ' without notice, and the remaining rows are still saved.
+        ' Each row is updated in its own Try. A row that fails to parse or update is skipped and
+        ' marked as failed, and the remaining rows are still saved.
         For iRowDG = 0 To dgRS.Items.Count - 1
             [rem] = New EC_Reminder
             Try
@@ -445,9 +448,9 @@ Public Class frmReminders
                 End If
 
 
-                objReminder.Update([rem], "")
+                If Not objReminder.Update([rem], "") Then bSaveFailed = True
             Catch
-
+                bSaveFailed = True
             End Try
 
         Next
@@ -463,16 +466,16 @@ Public Class frmReminders
             Try
                 lblTHm = CType(CType(CType(dgGTT.Items(iRowDG), DataGridItem).Cells(2), TableCell).FindControl("lblTHm"), Label)
                 ' Cells(3) holds the description. It is sent back with the threshold as shown
-                ' in the grid.
+                ' in the grid, but for the &nbsp; the grid shows in an empty cell.
                 grt.GrantTypeID = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(1).Text.Trim
-                grt.Description = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(3).Text.Trim
+                grt.Description = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(3).Text.Trim.Replace("&nbsp;", "")
                 If Not lblTHm Is Nothing Then
                     grt.Threshold = lblTHm.Text.Trim
                 End If
 
-                objGrantType.UpdateGrantType(grt, "")
+                If Not objGrantType.UpdateGrantType(grt, "") Then bSaveFailed = True
             Catch
-
+                bSaveFailed = True
             End Try
         Next
     End Sub

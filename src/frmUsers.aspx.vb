@@ -393,6 +393,7 @@ Public Class frmUsers
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

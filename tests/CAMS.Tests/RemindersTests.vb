@@ -19,7 +19,7 @@ Public Class RemindersTests
 
     <Fact>
     Public Sub AnAdminChangesAGrantTypeAndAReminderThatTheTargetsThenUse()
-        Db.Exec("insert into granttypes(granttypeid, description, threshold) values('RM7', 'RM7 & TEST GRANT', 2)")
+        Db.Exec("insert into granttypes(granttypeid, description, threshold) values('RM7', 'RM7 & TEST GRANT', 2), ('RM8', '', 1)")
         Dim weeks As String = Db.Scalar("select threshold || '|' || tttrbrt from reminders where reminderid = 3").ToString
         Try
             Dim web As WebSession = WebSession.LoggedIn("admin", "admin")
@@ -37,6 +37,7 @@ Public Class RemindersTests
             Assert.Equal("2|RM7 & TEST GRANT", Db.Scalar("select threshold || '|' || description from granttypes where granttypeid = 'RM7'").ToString)
             web.Post("btnSave", "Save")
             Assert.Equal("9|RM7 & TEST GRANT", Db.Scalar("select threshold || '|' || description from granttypes where granttypeid = 'RM7'").ToString)
+            Assert.Equal("1|", Db.Scalar("select threshold || '|' || description from granttypes where granttypeid = 'RM8'").ToString)
             Assert.Equal("10|3", Db.Scalar("select threshold || '|' || tttrbrt from reminders where reminderid = 3").ToString)
             Assert.Equal("2024-10-10|2024-03-20", Db.Scalar("select application_target(date '2024-01-10', null, 'RM7', null) || '|' || sl21_target(date '2024-01-10', null)").ToString)
             web.Post("btnCancel", "Cancel")
