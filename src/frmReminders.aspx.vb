@@ -466,7 +466,7 @@ Public Class frmReminders
             Try
                 lblTHm = CType(CType(CType(dgGTT.Items(iRowDG), DataGridItem).Cells(2), TableCell).FindControl("lblTHm"), Label)
                 ' Cells(3) holds the description. It is sent back with the threshold as shown
-                ' in the grid, but for the &nbsp; the grid shows in an empty cell.
+                ' in the grid; the &nbsp; of an empty cell goes back as an empty description.
                 grt.GrantTypeID = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(1).Text.Trim
                 grt.Description = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(3).Text.Trim.Replace("&nbsp;", "")
                 If Not lblTHm Is Nothing Then
