@@ -151,8 +151,8 @@ Public Class CAMSBasePage
     End Function
 
     Private Sub InitializeSession()
-        If Me.Session.Item("CAMS_USER") Is Nothing Then
-            RedirectToLogin(13)
+        If Me.Session.Item(Constants.CONST_TYPE_SESSION_NAME) Is Nothing Then
+            RedirectToLogin(Constants.CONST_ERROR_ACCESSDENIED_TOAPP)
         End If
     End Sub
 
@@ -160,7 +160,7 @@ Public Class CAMSBasePage
         Try
             Dim userFromSession As EC_User
             Dim deserialUser As New XmlSerializer(GetType(EC_User))
-            Dim shipReader As New StringReader(Me.Session.Item("CAMS_USER"))
+            Dim shipReader As New StringReader(Me.Session.Item(Constants.CONST_TYPE_SESSION_NAME))
             userFromSession = CType(deserialUser.Deserialize(shipReader), EC_User)
             If Not userFromSession Is Nothing Then
                 Return userFromSession

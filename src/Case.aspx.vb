@@ -574,7 +574,7 @@ Partial Public Class frmCase
     Private Sub ValidateAccessToCase(ByVal oCase As CAMS_BL.EC_Case)
         Dim oEC_User As EC_User = GetUserFromSession()
         If oEC_User Is Nothing Then
-            RedirectToLogin(21)
+            RedirectToLogin(Constants.CONST_ERROR_SESSION_EXPIRED)
             ' Ends the response so the checks below never run without a user.
             Response.End()
         End If

@@ -63,15 +63,15 @@ Public Class frmAllCases
             Dim user As CAMS_ADMIN.EC_User = GetUserFromSession()
 
             If Not user Is Nothing Then
-                ' The access check runs only on the first request. Code 11 sends the user to
-                ' the message page.
-                If Not Me.HasAccessTo(Me.GetControlID("frmAllCases.aspx"), user.AccessGroup) Then Me.RedirectToMsgPage(11, "") 'Invalid Authority Level
+                ' The access check runs only on the first request. A user without access is sent
+                ' to the access-denied message.
+                If Not Me.HasAccessTo(Me.GetControlID("frmAllCases.aspx"), user.AccessGroup) Then Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "") 'Invalid Authority Level
             End If
         End If
 
         'check group #
-        mnuCams.CurrentGroup = 30
-        mnuCams.CurrentItem = 31
+        mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+        mnuCams.CurrentItem = Constants.MENU_SEARCH_ALLCASES_ID
 
         'establecer los atributos para las cajas de texto
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
@@ -293,7 +293,7 @@ Public Class frmAllCases
     ''' reload. Page_Load has already replaced empty or non-positive input with 100.
     ''' </summary>
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
-        PagingBar1.CurrentPage = 1
+        PagingBar1.CurrentPage = FIRST_PAGE
         PagingBar1.TotalNPages = 1
         PagingBar1.PagesDisplayed = CType(txtRecordsPerPage.Text, Integer)
         RefreshResults(FIRST_PAGE, CType(txtRecordsPerPage.Text, Integer))

@@ -38,14 +38,14 @@ Public Class frmByCaseId
             If Not User Is Nothing Then
                 '2 verify if the user has access to the page
                 If Not HasAccessTo(GetControlID("frmByCaseId.aspx"), User.AccessGroup) Then
-                    RedirectToMsgPage(11, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
         'Set Menu
-        mnuCams.CurrentGroup = 30
-        mnuCams.CurrentItem = 32
+        mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+        mnuCams.CurrentItem = Constants.MENU_SEARCH_CASEBYID_ID
 
         txtCaseId.Attributes.Add("onkeypress", "javascript:if(event.keyCode==13)fnSearch();")
 

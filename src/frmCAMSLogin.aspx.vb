@@ -92,7 +92,7 @@ Partial Public Class frmLogin
 
         lSerField.Serialize(lWriteUserData, prmUser)
         lstrUserString = lWriteUserData.ToString
-        Session.Add("CAMS_USER", lstrUserString)
+        Session.Add(Constants.CONST_TYPE_SESSION_NAME, lstrUserString)
         Try
             Session.Timeout = Convert.ToInt32(ConfigurationSettings.AppSettings("TimeOut"))
         Catch ex As Exception

@@ -39,10 +39,10 @@ Partial Public Class frmCase
             If user Is Nothing Then
                 ' Response.End stops the request here, so the code below never reads AccessGroup
                 ' from a missing user.
-                RedirectToLogin(21)
+                RedirectToLogin(Constants.CONST_ERROR_SESSION_EXPIRED)
                 Response.End()
             End If
-            If Not HasAccessTo(GetControlID("frmCase.aspx"), user.AccessGroup) Then RedirectToMsgPage(11, "")
+            If Not HasAccessTo(GetControlID("frmCase.aspx"), user.AccessGroup) Then RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
             If Not Request.QueryString.Item("action") Is Nothing Then
                 ' Trimmed and upper-cased so that "u" or " U " still match the "U" and "I" checks
                 ' later on.
@@ -53,13 +53,13 @@ Partial Public Class frmCase
                 hdAction.Value = "I"
             End If
             ' Users in group "TA" may view or edit cases but may not open the page in "I" mode.
-            If (user.AccessGroup = "TA" And hdAction.Value = "I") Then RedirectToMsgPage(11, "")
+            If (user.AccessGroup = "TA" And hdAction.Value = "I") Then RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
             LoadControls()
             DefaultControlValue(user)
             ValidateAccessToControls(user)
         End If
-        mnuCams.CurrentGroup = 20
-        mnuCams.CurrentItem = 21
+        mnuCams.CurrentGroup = Constants.MENU_NEW_ID
+        mnuCams.CurrentItem = Constants.MENU_NEW_CASE_ID
 
         ' Pressing Enter (key code 13) in the NIN box starts the client lookup without a click.
         txtApplNIN.Attributes.Add("onkeypress", "javascript:if(event.keyCode==13)fnBringClient();")

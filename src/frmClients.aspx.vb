@@ -89,13 +89,13 @@ Public Class frmClients
             Dim oEC_User As EC_User = Me.GetUserFromSession
             If Not oEC_User Is Nothing Then
                 If Not HasAccessTo(MyBase.GetControlID("frmClients.aspx"), oEC_User.AccessGroup) Then
-                    Me.RedirectToMsgPage("11", "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        mnuCams.CurrentGroup = 20
-        mnuCams.CurrentItem = 22
+        mnuCams.CurrentGroup = Constants.MENU_NEW_ID
+        mnuCams.CurrentItem = Constants.MENU_NEW_CLIENT_ID
 
         Me.txtMoreLessThan.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decOK')")
         Me.txtAgeProperty.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNO')")

@@ -35,16 +35,16 @@ Public Class frmContractorStage
             Dim User As EC_User = Me.GetUserFromSession
 
             If Not User Is Nothing Then
-                ' A user whose access group lacks this page is sent to message 11.
+                ' A user whose access group lacks this page is sent to the access-denied message.
                 If Not Me.HasAccessTo(Me.GetControlID("frmContractorStage.aspx"), User.AccessGroup) Then
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        mnuCams.CurrentGroup = 60
-        ' Group 60, item 65 is shared with the other contractor report pages.
-        mnuCams.CurrentItem = 65
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        ' The Contractor menu item is shared with the other contractor report pages.
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_CONTRACTOR_ID
         If Not Page.IsPostBack Then
             Me.LoadControls()
         End If

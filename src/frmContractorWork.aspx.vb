@@ -25,9 +25,9 @@ Public Class frmContractorWork
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Group 60, item 65 is shared with the workload and stage pages.
-        Me.mnuCams.CurrentGroup = 60
-        mnuCams.CurrentItem = 65
+        ' The Contractor menu item is shared with the workload and stage pages.
+        Me.mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_CONTRACTOR_ID
     End Sub
 
     Protected Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -38,16 +38,16 @@ Public Class frmContractorWorkload
             Dim User As EC_User = Me.GetUserFromSession
 
             If Not User Is Nothing Then
-                ' A user whose access group lacks this page is sent to message 11.
+                ' A user whose access group lacks this page is sent to the access-denied message.
                 If Not Me.HasAccessTo(Me.GetControlID("frmContractorWorkload.aspx"), User.AccessGroup) Then
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        mnuCams.CurrentGroup = 60
-        ' The same menu entry (60/65) is highlighted by the other contractor report pages.
-        mnuCams.CurrentItem = 65
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        ' The same menu entry is highlighted by the other contractor report pages.
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_CONTRACTOR_ID
         ' The path is written only on the first request.
         If Not IsPostBack Then
             Dim sb As New StringBuilder

@@ -67,12 +67,12 @@ Public Class frmContractors
             If (Not (objUser Is Nothing)) Then
                 ' Verify if the page can be viewed by user
                 If (Not HasAccessTo(GetControlID("frmContractors.aspx"), objUser.AccessGroup)) Then
-                    RedirectToMsgPage(11, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
-        mnuCams.CurrentGroup = 50
-        mnuCams.CurrentItem = 51
+        mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+        mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_CONTRACTOR_ID
         If (Not Request.QueryString("event") Is Nothing) Then
             If (Request.QueryString("event").Equals("popup")) Then
                 mnuCams.Visible = False
@@ -452,7 +452,7 @@ Public Class frmContractors
     End Sub
 
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
-        PagingBar1.CurrentPage = 1
+        PagingBar1.CurrentPage = FIRST_PAGE
         PagingBar1.TotalNPages = 1
         PagingBar1.PagesDisplayed = CType(txtRecordsPerPage.Text, Integer)
         Me.RefreshResults(Me.FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))

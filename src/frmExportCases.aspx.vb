@@ -39,12 +39,12 @@ Public Class frmExportCases
             u = GetUserFromSession()
             If Not u Is Nothing Then
                 If Not HasAccessTo(GetControlID("frmExportCases.aspx"), u.AccessGroup) Then
-                    RedirectToMsgPage(CStr(11), "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
-        mnuCams.CurrentGroup = 40
-        mnuCams.CurrentItem = 42
+        mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+        mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_EXPORT_ID
 
         LoadControls()
         DefaultControlValue()

@@ -41,17 +41,17 @@ Public Class frmGTByAreas
             Dim User As EC_User = Me.GetUserFromSession
 
             If Not User Is Nothing Then
-                ' A user whose access group lacks this page is sent to message 11.
+                ' A user whose access group lacks this page is sent to the access-denied message.
                 If Not Me.HasAccessTo(Me.GetControlID("frmGTByAreas.aspx"), User.AccessGroup) Then
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
 
-        ' Highlights group 60, item 64 in the menu.
-        mnuCams.CurrentGroup = 60
-        mnuCams.CurrentItem = 64
+        ' Highlights Reports > Grant Type by Ind. Areas in the menu.
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_GRANTTYPEINDAREAS_ID
         txtYearIni.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNO')")
         txtYearEnd.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNO')")
         txtYearIni.Attributes.Add("onblur", "ValidateYear('txtYearIni')")

@@ -82,12 +82,12 @@ Public Class frmGrantOffices
         If Not ocEC_User Is Nothing Then
             'Verify if the user has permission to view this form
             If (Not HasAccessTo(GetControlID("frmGrantOffices.aspx"), ocEC_User.AccessGroup)) Then
-                RedirectToMsgPage("11", "") 'No permission
+                RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "") 'No permission
                 Return
             End If
         End If
-        mnuCams.CurrentGroup = 50
-        mnuCams.CurrentItem = 52
+        mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+        mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_GRANTOFFICE_ID
 
         txtRecordsPerPage.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNo')")
 

@@ -238,7 +238,7 @@ Public Class frmGrantTypes
                 btnAdd_Click()
 
                 'Update list with the new grant type
-                RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
+                RefreshResults(FIRST_PAGE, Convert.ToInt32(txtRecordsPerPage.Text))
             Else
                 'Grant type already exists.
                 If sMessage = "EXISTS" Then
@@ -311,7 +311,7 @@ Public Class frmGrantTypes
                 btnAdd_Click()
 
                 'Update list without the deleted grant type
-                RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
+                RefreshResults(FIRST_PAGE, Convert.ToInt32(txtRecordsPerPage.Text))
             End If
         End If
     End Sub
@@ -426,7 +426,7 @@ Public Class frmGrantTypes
     ''' empty or below 1. A new page size always restarts at the first page.
     ''' </summary>
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
-        PagingBar1.CurrentPage = 1
+        PagingBar1.CurrentPage = FIRST_PAGE
         PagingBar1.TotalNPages = 1
         ' PagesDisplayed follows the records-per-page value, as in RefreshResults.
         PagingBar1.PagesDisplayed = CInt(txtRecordsPerPage.Text)

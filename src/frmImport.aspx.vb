@@ -45,13 +45,13 @@ Public Class frmImport
             Dim userSession As CAMS_ADMIN.EC_User = Me.GetUserFromSession
             If Not userSession Is Nothing Then
                 If Not Me.HasAccessTo(GetControlID("frmImport.aspx"), userSession.AccessGroup) Then
-                    RedirectToMsgPage(11, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        mnuCams.CurrentGroup = 40
-        mnuCams.CurrentItem = 41
+        mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+        mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_IMPORT_ID
 
         lblMsgImport.Text = String.Empty
         txtLog.Text = String.Empty

@@ -34,8 +34,8 @@ Public Class frmMessage
 
         If Not Request.QueryString("redirect") Is Nothing Then
             If Request.QueryString("redirect").IndexOf("frmCase.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 20
-                mnuCams.CurrentItem = 21
+                mnuCams.CurrentGroup = Constants.MENU_NEW_ID
+                mnuCams.CurrentItem = Constants.MENU_NEW_CASE_ID
 
                 If Not (Request.QueryString("action") Is Nothing) And Not (Request.QueryString("caseid") Is Nothing) Then
                     lnkReturn.HRef = lnkReturn.HRef + "New/frmCase.aspx?action=" & Request.QueryString("action") & "&caseid=" & Request.QueryString("caseid")
@@ -44,8 +44,8 @@ Public Class frmMessage
                 End If
                 SetMessageCase()
             ElseIf Request.QueryString("redirect").IndexOf("frmClients.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 20
-                mnuCams.CurrentItem = 22
+                mnuCams.CurrentGroup = Constants.MENU_NEW_ID
+                mnuCams.CurrentItem = Constants.MENU_NEW_CLIENT_ID
                 If ApplicationPath.EndsWith("/") Then
                     lnkReturn.HRef = ApplicationPath
                 Else
@@ -59,81 +59,81 @@ Public Class frmMessage
                 End If
                 SetMessageClient()
             ElseIf Request.QueryString("redirect").IndexOf("frmContractors.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 50
-                mnuCams.CurrentItem = 51
+                mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+                mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_CONTRACTOR_ID
                 SetMessageAnyPageAccessDenied()
 
             ElseIf Request.QueryString("redirect").IndexOf("frmGrantOffices.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 50
-                mnuCams.CurrentItem = 52
+                mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+                mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_GRANTOFFICE_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmGrantTypes.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 50
-                mnuCams.CurrentItem = 54
+                mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+                mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_GRANTTYPE_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmProfessionals.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 50
-                mnuCams.CurrentItem = 53
+                mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+                mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_PROFESSIONAL_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmContractorStage.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 65
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_CONTRACTOR_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmContractorWorkload.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 65
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_CONTRACTOR_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmGTByAreas.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 64
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_GRANTTYPEINDAREAS_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmQSummary.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 62
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_QSUMM_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmTargetsMet.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 61
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_TARGETSMET_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmWorkByAreas.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 60
-                mnuCams.CurrentItem = 63
+                mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+                mnuCams.CurrentItem = Constants.MENU_REPORTS_WORKINDAREAS_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmAllCases.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 31
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_ALLCASES_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmByCaseId.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 32
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_CASEBYID_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmMyCases.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 33
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_MYCASES_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmSClient.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 34
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_CLIENT_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmExportCases.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 40
-                mnuCams.CurrentItem = 42
+                mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+                mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_EXPORT_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmImport.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 40
-                mnuCams.CurrentItem = 41
+                mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+                mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_IMPORT_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmWorkOffline.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 40
-                mnuCams.CurrentItem = 43
+                mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+                mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_WOFFLINE_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmReminders.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 70
-                mnuCams.CurrentItem = 72
+                mnuCams.CurrentGroup = Constants.MENU_SETTINGS_ID
+                mnuCams.CurrentItem = Constants.MENU_SETTINGS_THRESHOLD_ID
                 SetMessageAnyPageAccessDenied()
             ElseIf Request.QueryString("redirect").IndexOf("frmUsers.aspx") <> -1 Then
-                mnuCams.CurrentGroup = 70
-                mnuCams.CurrentItem = 71
+                mnuCams.CurrentGroup = Constants.MENU_SETTINGS_ID
+                mnuCams.CurrentItem = Constants.MENU_SETTINGS_USERS_ID
                 lnkReturn.HRef = lnkReturn.HRef + "Settings/" & "frmUsers.aspx"
                 SetMessageUser()
             End If

@@ -62,7 +62,7 @@ Public Class frmMyCases
 
         If Not User Is Nothing Then
             If (Not User.AccessGroup = "TA") And (Not User.AccessGroup = "HA") Then
-                RedirectToLogin(11)
+                RedirectToLogin(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE)
             Else
                 lblUser.Text = User.Name & " " & User.Surname
 
@@ -80,8 +80,8 @@ Public Class frmMyCases
         If Not Request.QueryString("status") Is Nothing Then
 
             If Request.QueryString("status").Equals("N") Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 33
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_MYCASES_ID
 
                 If Not IsPostBack Then
                     Dim sPath As New System.Text.StringBuilder
@@ -96,8 +96,8 @@ Public Class frmMyCases
                 lblStatus.Text = "Normal"
 
             ElseIf Request.QueryString("status").Equals("A") Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 33
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_MYCASES_ID
 
                 If Not IsPostBack Then
                     Dim sPath As New System.Text.StringBuilder
@@ -112,8 +112,8 @@ Public Class frmMyCases
                 lblStatus.Text = "Attention"
 
             ElseIf Request.QueryString("status").Equals("IA") Then
-                mnuCams.CurrentGroup = 30
-                mnuCams.CurrentItem = 33
+                mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+                mnuCams.CurrentItem = Constants.MENU_SEARCH_MYCASES_ID
                 If Not IsPostBack Then
                     Dim sPath As New System.Text.StringBuilder
                     sPath.Append("<script language='Javascript'>")
@@ -128,7 +128,7 @@ Public Class frmMyCases
 
             End If
         Else
-            RedirectToLogin(11)
+            RedirectToLogin(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE)
         End If
 
 
@@ -273,11 +273,11 @@ Public Class frmMyCases
 
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
         'Reset paging options
-        PagingBar1.CurrentPage = 1
+        PagingBar1.CurrentPage = FIRST_PAGE
         PagingBar1.TotalNPages = 1
         PagingBar1.PagesDisplayed = CType(txtRecordsPerPage.Text, Integer)
 
-        RefreshResults(1, CType(txtRecordsPerPage.Text, Integer))
+        RefreshResults(FIRST_PAGE, CType(txtRecordsPerPage.Text, Integer))
     End Sub
     Private Sub PagingBar1_ChangePage(ByVal sender As Object, ByVal e As PACNET.WebControls.ChangePageEventArgs) Handles PagingBar1.ChangePage
         RefreshResults(e.SelectedPage, CType(txtRecordsPerPage.Text, Integer))

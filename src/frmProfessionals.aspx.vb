@@ -51,11 +51,11 @@ Public Class frmProfessionals
         If IsPostBack = False Then
             Dim ouser As CAMS_ADMIN.EC_User = Me.GetUserFromSession
             If ouser IsNot Nothing Then
-                If Not Me.HasAccessTo(Me.GetControlID("frmProfessionals.aspx"), ouser.AccessGroup) Then Me.RedirectToMsgPage(11, "")
+                If Not Me.HasAccessTo(Me.GetControlID("frmProfessionals.aspx"), ouser.AccessGroup) Then Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
             End If
         End If
-        mnuCams.CurrentGroup = 50
-        mnuCams.CurrentItem = 53
+        mnuCams.CurrentGroup = Constants.MENU_MAINTENANCE_ID
+        mnuCams.CurrentItem = Constants.MENU_MAINTENANCE_PROFESSIONAL_ID
 
         If Not (Request.QueryString("event")) Is Nothing Then
             If Request.QueryString("event").Equals("popup") Then
@@ -276,7 +276,7 @@ Public Class frmProfessionals
                 RedirectToMsgPage("ERROR_UNEXPECTED")
             Else
                 Me.btnAdd_Click()
-                RefreshResults(1, Convert.ToInt32(txtRecordsPerPage.Text))
+                RefreshResults(FIRST_PAGE, Convert.ToInt32(txtRecordsPerPage.Text))
             End If
         End If
     End Sub

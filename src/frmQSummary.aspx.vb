@@ -42,13 +42,13 @@ Public Class frmQSummary
                 'Check that the current user has access rights for this page
                 If Not (Me.HasAccessTo(Me.GetControlID("frmQSummary.aspx"), currUser.AccessGroup)) Then
                     'Redirect to Error page?
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        mnuCams.CurrentGroup = 60
-        mnuCams.CurrentItem = 62
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_QSUMM_ID
 
 
         txtYearIni.Attributes.Add("onKeyPress", "fnOnlyDigits(event,'decNO')")

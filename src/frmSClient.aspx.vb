@@ -84,15 +84,15 @@ Public Class frmSClient
             Dim currentUser As EC_User = Me.GetUserFromSession
             If (Not currentUser Is Nothing) Then
                 If (Not Me.HasAccessTo(GetControlID("frmSClient.aspx"), currentUser.AccessGroup)) Then
-                    RedirectToMsgPage("11", "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
 
             End If
         End If
 
         'Tab
-        mnuCams.CurrentGroup = 30
-        mnuCams.CurrentItem = 34
+        mnuCams.CurrentGroup = Constants.MENU_SEARCH_ID
+        mnuCams.CurrentItem = Constants.MENU_SEARCH_CLIENT_ID
 
         If Not (Request.QueryString("event")) Is Nothing Then
             If (Request.QueryString("event").Equals("popup")) Then
@@ -367,7 +367,7 @@ Public Class frmSClient
     End Sub
 
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
-        Me.PagingBar1.CurrentPage = 1
+        Me.PagingBar1.CurrentPage = FIRST_PAGE
         Me.PagingBar1.TotalNPages = 1
         Me.PagingBar1.PagesDisplayed = CType(Me.txtRecordsPerPage.Text, Integer)
         RefreshResults(FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))

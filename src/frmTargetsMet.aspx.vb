@@ -42,15 +42,15 @@ Public Class frmTargetsMet
                 'Check that the current user has access rights for this page
                 If Not (Me.HasAccessTo(Me.GetControlID("frmTargetsMet.aspx"), currUser.AccessGroup)) Then
                     'Redirect to Error page?
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
 
         End If
 
 
-        mnuCams.CurrentGroup = 60
-        mnuCams.CurrentItem = 61
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_TARGETSMET_ID
 
 
         LoadControls()

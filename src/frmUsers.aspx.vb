@@ -64,7 +64,7 @@ Public Class frmUsers
             Dim UserLogged As EC_User = GetUserFromSession()
             If Not UserLogged Is Nothing Then
                 If Not HasAccessTo(GetControlID("frmUsers.aspx"), UserLogged.AccessGroup) Then
-                    Me.RedirectToMsgPage(11, "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
             Me.ValidateUser(UserLogged)
@@ -289,11 +289,11 @@ Public Class frmUsers
                     Me.lblValLogin.Text = "Login cannot be modified"
                     Me.lblValLogin.Visible = True
                 ElseIf strMessageError = "ERROR_TA" Then
-                    RedirectToMsgPage(32, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_USER_IN_CASE_TA, "")
                 ElseIf strMessageError = "ERROR_HA" Then
-                    RedirectToMsgPage(31, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_USER_IN_CASE_HA, "")
                 ElseIf strMessageError = "ERROR_GO" Then
-                    RedirectToMsgPage(33, "")
+                    RedirectToMsgPage(Constants.CONST_ERROR_USER_IN_GRANTOFFICE, "")
                 End If
             Else
                 Me.hdEvent.Value = ""
@@ -313,7 +313,7 @@ Public Class frmUsers
 
         If Not oUserEnt Is Nothing Then
             If Not oUserCtrl.DeleteUser(oUserEnt, strMessageError) Then
-                RedirectToMsgPage(34, "")
+                RedirectToMsgPage(Constants.CONST_ERROR_USER_NOTDELETED, "")
             Else
                 btnAdd_Click()
                 RefreshResults(FIRST_PAGE, Convert.ToInt32(Me.txtRecordsPerPage.Text))
@@ -430,10 +430,10 @@ Public Class frmUsers
     End Sub
 
     Private Sub txtRecordsPerPage_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRecordsPerPage.TextChanged
-        Me.PagingBar1.CurrentPage = 1
+        Me.PagingBar1.CurrentPage = FIRST_PAGE
         Me.PagingBar1.TotalNPages = 1
         Me.PagingBar1.PagesDisplayed = CType(Me.txtRecordsPerPage.Text, Integer)
-        Me.RefreshResults(1, CType(Me.txtRecordsPerPage.Text, Integer))
+        Me.RefreshResults(FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))
     End Sub
 
     Private Sub PagingBar1_ChangePage(ByVal sender As Object, ByVal e As PACNET.WebControls.ChangePageEventArgs) Handles PagingBar1.ChangePage

@@ -42,14 +42,14 @@ Public Class frmWorkByAreas
                 'Check that the current user has access rights for this page
                 If Not (Me.HasAccessTo(Me.GetControlID("frmWorkByAreas.aspx"), currUser.AccessGroup)) Then
                     'Redirect to Error page?
-                    Me.RedirectToMsgPage(CStr(11), "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
 
         End If
 
-        mnuCams.CurrentGroup = 60
-        mnuCams.CurrentItem = 63
+        mnuCams.CurrentGroup = Constants.MENU_REPORTS_ID
+        mnuCams.CurrentItem = Constants.MENU_REPORTS_WORKINDAREAS_ID
 
         LoadControls()
         DefaultControlValue()

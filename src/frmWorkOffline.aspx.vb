@@ -36,13 +36,13 @@ Public Class frmWorkOffline
             Dim usr As CAMS_ADMIN.EC_User = Me.GetUserFromSession()
             If Not usr Is Nothing Then
                 If Not Me.HasAccessTo(Me.GetControlID("frmWorkOffline.aspx"), usr.AccessGroup) Then
-                    Me.RedirectToMsgPage(11, "")
+                    Me.RedirectToMsgPage(Constants.CONST_ERROR_ACCESSDENIED_TOPAGE, "")
                 End If
             End If
         End If
 
-        Me.mnuCams.CurrentGroup = 40
-        Me.mnuCams.CurrentItem = 43
+        Me.mnuCams.CurrentGroup = Constants.MENU_SPREADSHEET_ID
+        Me.mnuCams.CurrentItem = Constants.MENU_SPREADSHEET_WOFFLINE_ID
         If Not IsPostBack Then
 
             Dim sb As New System.Text.StringBuilder
