@@ -160,8 +160,8 @@ Public Class CAMSBasePage
         Try
             Dim userFromSession As EC_User
             Dim deserialUser As New XmlSerializer(GetType(EC_User))
-            Dim shipReader As New StringReader(Me.Session.Item(Constants.CONST_TYPE_SESSION_NAME))
-            userFromSession = CType(deserialUser.Deserialize(shipReader), EC_User)
+            Dim userReader As New StringReader(Me.Session.Item(Constants.CONST_TYPE_SESSION_NAME))
+            userFromSession = CType(deserialUser.Deserialize(userReader), EC_User)
             If Not userFromSession Is Nothing Then
                 Return userFromSession
             Else

@@ -114,10 +114,10 @@ Public Class frmAllCases
 
     Private Sub LoadControls()
         Dim ds As Data.DataSet
-        Dim objclient As New CAMS_BL.CC_Case
+        Dim objCase As New CAMS_BL.CC_Case
 
         Try
-            ds = objclient.GetDataForControls()
+            ds = objCase.GetDataForControls()
             ' Each list gets a leading item with empty text and value, so nothing is chosen at
             ' first. If loading fails, the lists are left as they were.
             If Not ds Is Nothing Then
@@ -211,20 +211,20 @@ Public Class frmAllCases
                 ElseIf ds.Tables(0).Rows(0).Item("record_count") < System.Convert.ToInt32(txtRecordsPerPage.Text) Then
                     PagingBar1.TotalNPages = 1
                 Else
-                    Dim dec1, dec2 As Object
-                    Dim tot1 As Integer
+                    Dim pagesRatio, roundedPages As Object
+                    Dim totalPages As Integer
                     ' The page count is the ceiling of record_count / page size. For 250 rows
                     ' at 100 per page, 2.5 rounds to 2, and since 2.5 > 2 the result is 3. For
                     ' 260 rows, 2.6 rounds to 3, which is not exceeded, so it stays 3. Either
                     ' rounding direction gives the ceiling.
-                    dec1 = ds.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(txtRecordsPerPage.Text)
-                    dec2 = System.Decimal.Round(dec1, 0)
-                    If dec1 > dec2 Then
-                        tot1 = dec2 + 1
+                    pagesRatio = ds.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(txtRecordsPerPage.Text)
+                    roundedPages = System.Decimal.Round(pagesRatio, 0)
+                    If pagesRatio > roundedPages Then
+                        totalPages = roundedPages + 1
                     Else
-                        tot1 = dec2
+                        totalPages = roundedPages
                     End If
-                    PagingBar1.TotalNPages = tot1
+                    PagingBar1.TotalNPages = totalPages
                 End If
                 If ds.Tables(0).Rows.Count > 0 Then
                     ' The dataset holds only the requested page, so the grid's own page index

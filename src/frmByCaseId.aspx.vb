@@ -77,9 +77,9 @@ Public Class frmByCaseId
     Private Sub Search()
 
         'get the BL instance
-        Dim Chin As New CC_Case
+        Dim oCase As New CC_Case
 
-        If Chin.CaseExists(txtCaseId.Text.Trim) Then
+        If oCase.CaseExists(txtCaseId.Text.Trim) Then
             '-Yes. Load the information to the controls
             Response.Redirect(ApplicationPath + "/New/frmCase.aspx?action=u&caseid=" + txtCaseId.Text.Trim, True)
 

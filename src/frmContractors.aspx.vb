@@ -138,10 +138,10 @@ Public Class frmContractors
     ''' </summary>
     ''' -----------------------------------------------------------
     Private Sub LoadDropDownLists()
-        Dim objSchemes As New CAMS_BL.CC_Contractor
+        Dim objContractors As New CAMS_BL.CC_Contractor
         Dim objResults As DataSet
         Try
-            objResults = objSchemes.GetDataForControls
+            objResults = objContractors.GetDataForControls
             If (Not objResults Is Nothing) Then
 
                 'Fill Location Drop Down List
@@ -181,17 +181,17 @@ Public Class frmContractors
                     If objResults.Tables(0).Rows(0)("record_count") < Convert.ToInt32(txtRecordsPerPage.Text) Then
                         PagingBar1.TotalNPages = 1
                     Else
-                        Dim dblvalue As Object = (objResults.Tables(0).Rows(0)("record_count")) / Convert.ToInt32(txtRecordsPerPage.Text)
+                        Dim pagesRatio As Object = (objResults.Tables(0).Rows(0)("record_count")) / Convert.ToInt32(txtRecordsPerPage.Text)
 
-                        Dim dblResult As Object = Decimal.Round(CDec(dblvalue), 0)
+                        Dim roundedPages As Object = Decimal.Round(CDec(pagesRatio), 0)
 
-                        Dim nNumNRows As Integer
-                        If dblvalue > dblResult Then
-                            nNumNRows = CInt(dblResult + 1)
+                        Dim nTotalPages As Integer
+                        If pagesRatio > roundedPages Then
+                            nTotalPages = CInt(roundedPages + 1)
                         Else
-                            nNumNRows = CInt(dblResult)
+                            nTotalPages = CInt(roundedPages)
                         End If
-                        PagingBar1.TotalNPages = nNumNRows
+                        PagingBar1.TotalNPages = nTotalPages
                     End If
 
                 End If
@@ -280,9 +280,9 @@ Public Class frmContractors
         Dim objNewContractor As CAMS_BL.EC_Contractor = SetProperties()
         objContractor = New CAMS_BL.CC_Contractor
 
-        Dim nId As String
+        Dim sErrorID As String
         If (Not (objNewContractor Is Nothing)) Then
-            If (objContractor.SaveContractor(objNewContractor, nId)) Then
+            If (objContractor.SaveContractor(objNewContractor, sErrorID)) Then
                 btnAdd_Click() : RefreshResults(Me.FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))
             Else
                 RedirectToMsgPage("ERROR_UNEXPECTED")
@@ -295,11 +295,11 @@ Public Class frmContractors
         Dim objNewContractor As CAMS_BL.EC_Contractor = SetProperties()
         objContractor = New CAMS_BL.CC_Contractor
 
-        Dim nId As String
+        Dim sErrorID As String
 
         If (Not (objNewContractor Is Nothing)) Then
-            If (Not objContractor.UpdateContractor(objNewContractor, nId)) Then
-                If nId = "NOEXISTS" Then
+            If (Not objContractor.UpdateContractor(objNewContractor, sErrorID)) Then
+                If sErrorID = "NOEXISTS" Then
                 End If
                 RedirectToMsgPage("ERROR_UNEXPECTED")
             Else
@@ -318,12 +318,12 @@ Public Class frmContractors
         Dim objNewContractor As CAMS_BL.EC_Contractor = SetProperties()
         objContractor = New CAMS_BL.CC_Contractor
 
-        Dim nId As String
+        Dim sErrorID As String
         If (Not (objNewContractor Is Nothing)) Then
-            If (objContractor.DeleteContractor(objNewContractor, nId)) Then
+            If (objContractor.DeleteContractor(objNewContractor, sErrorID)) Then
                 btnAdd_Click() : RefreshResults(Me.FIRST_PAGE, CType(Me.txtRecordsPerPage.Text, Integer))
             Else
-                If nId = "NOEXISTS" Then
+                If sErrorID = "NOEXISTS" Then
                 End If
                 RedirectToMsgPage("ERROR_UNEXPECTED")
             End If

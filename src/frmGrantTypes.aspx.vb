@@ -409,10 +409,10 @@ Public Class frmGrantTypes
     ''' <param name="prmItemID"></param>
     ''' <remarks></remarks>
     Private Sub LoadItem(ByVal prmItemID As String)
-        Dim objReviewer As New CAMS_BL.CC_GrantType()
-        Dim objReviewerInfo As CAMS_BL.EC_GrantType = objReviewer.GetGrantTypeByID(prmItemID)
-        If Not objReviewerInfo Is Nothing Then
-            With objReviewerInfo
+        Dim objGrantType As New CAMS_BL.CC_GrantType()
+        Dim objEGrantType As CAMS_BL.EC_GrantType = objGrantType.GetGrantTypeByID(prmItemID)
+        If Not objEGrantType Is Nothing Then
+            With objEGrantType
                 txtGrantType.Text = .Description
                 txtAbbreviation.Text = .GrantTypeID
                 txtThreshold.Text = .Threshold

@@ -35,13 +35,13 @@ Public Class frmHeader
 #Region " Events "
 
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		Dim objCollection As CAMS_ADMIN.EC_User
+		Dim objUser As CAMS_ADMIN.EC_User
 
 		imgLogo.ImageUrl = System.Configuration.ConfigurationSettings.AppSettings("LogoPath")
 		' A user must already be in session. Name and Surname are read with no Nothing check.
-		objCollection = GetUserFromSession()
+		objUser = GetUserFromSession()
 		' Space(3) adds three trailing spaces after the name.
-		lblUserName.Text = objCollection.Name + " " + objCollection.Surname + Space(3)
+		lblUserName.Text = objUser.Name + " " + objUser.Surname + Space(3)
 		imgHome.ImageUrl = "./images/icono_home.gif"
 
 	End Sub

@@ -63,7 +63,7 @@ Public Class frmHome
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim ds As DataSet
 		Dim oCase As CAMS_BL.CC_Case
-		Dim objCollection As CAMS_ADMIN.EC_User
+		Dim objUser As CAMS_ADMIN.EC_User
 		Dim lastBatchTime As DateTime
 		Dim sTime As String
 
@@ -71,27 +71,27 @@ Public Class frmHome
 		mnuCams.CurrentItem = Constants.MENU_HOME_ID
 		oCase = New CAMS_BL.CC_Case
 
-		objCollection = GetUserFromSession()
+		objUser = GetUserFromSession()
 		' With no user in session, all count labels keep their markup text, but the batch
 		' message is still set.
-		If Not objCollection Is Nothing Then
+		If Not objUser Is Nothing Then
 			' Only HA and TA users see the "my working cases" panel and its per-user counts.
 			' Every other group gets only the totals below.
-			If (objCollection.AccessGroup <> Constants.CONST_ACCESSGROUP_HA) And (objCollection.AccessGroup <> Constants.CONST_ACCESSGROUP_TA) Then
+			If (objUser.AccessGroup <> Constants.CONST_ACCESSGROUP_HA) And (objUser.AccessGroup <> Constants.CONST_ACCESSGROUP_TA) Then
 				lblTitleMyWC.Visible = False
 				pnlMyWorkingCases.Visible = False
 			Else
 				' These calls pass the user's ID. The totals below make the same call with 0
 				' in its place.
-				lblAGNormal.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_NORMAL, objCollection.UserID).ToString
-				lblAGAtt.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_ATTENTION, objCollection.UserID).ToString
-				lblAGImAtt.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_IMMATTENTION, objCollection.UserID).ToString
+				lblAGNormal.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_NORMAL, objUser.UserID).ToString
+				lblAGAtt.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_ATTENTION, objUser.UserID).ToString
+				lblAGImAtt.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_IMMATTENTION, objUser.UserID).ToString
 			End If
-			lblTotNormal.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_NORMAL, 0).ToString
-			lblTotAtt.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_ATTENTION, 0).ToString
-			lblTotImAtt.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_IMMATTENTION, 0).ToString
-			lblTotCanc.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_CANCELLED, 0).ToString
-			lblTotClosed.Text = oCase.GetNumberCases(objCollection.AccessGroup, Constants.CONST_CASESTATUS_CLOSED, 0).ToString
+			lblTotNormal.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_NORMAL, 0).ToString
+			lblTotAtt.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_ATTENTION, 0).ToString
+			lblTotImAtt.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_IMMATTENTION, 0).ToString
+			lblTotCanc.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_CANCELLED, 0).ToString
+			lblTotClosed.Text = oCase.GetNumberCases(objUser.AccessGroup, Constants.CONST_CASESTATUS_CLOSED, 0).ToString
 		End If
 
 		ds = oCase.GetBatchInf()

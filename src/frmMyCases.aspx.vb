@@ -158,7 +158,7 @@ Public Class frmMyCases
     End Sub
     Private Sub RefreshResults(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer)
         '1. Call Business Layer in order to get the Cases 
-        Dim Salt As CC_Case = New CC_Case
+        Dim oCase As CC_Case = New CC_Case
         Dim ds As DataSet
         Dim criteria As New AllCasesParameters
 
@@ -189,7 +189,7 @@ Public Class frmMyCases
 
         Try
             With criteria
-                ds = Salt.GetCases(nPage, CType(txtRecordsPerPage.Text, Integer), .IsFromMyCases, .CaseId, .RefNum, .SimRefNum, .GT, .SimGT, .Surname, .Address, .Postcode, .Status, .GO, .Stage, .HA, .TA, .Contractor)
+                ds = oCase.GetCases(nPage, CType(txtRecordsPerPage.Text, Integer), .IsFromMyCases, .CaseId, .RefNum, .SimRefNum, .GT, .SimGT, .Surname, .Address, .Postcode, .Status, .GO, .Stage, .HA, .TA, .Contractor)
             End With
 
             If Not ds Is Nothing Then

@@ -53,14 +53,14 @@ Public Class frmPrintContractorWork
     Private Sub FillReport()
         Dim dsReport As DataSet
         Dim objContractorEC As EC_Contractor
-        Dim EnglandUser As EC_User = GetUserFromSession()
+        Dim oUser As EC_User = GetUserFromSession()
         Dim objContractor As New CC_Contractor
         Dim strIdContractor As String = ""
         Dim objCAMSWork As New CC_ContractorWork
 
         Try
             If Not Request.QueryString("id") Is Nothing Then strIdContractor = Request.QueryString("id").Trim()
-            If Not EnglandUser Is Nothing Then lblUser.Text = EnglandUser.Name & " " & EnglandUser.Surname
+            If Not oUser Is Nothing Then lblUser.Text = oUser.Name & " " & oUser.Surname
             ' id must be an integer string. A non-numeric value makes CInt throw, and the Catch
             ' then binds the repeater to Nothing. With no id, nothing is looked up.
             If Not strIdContractor.Trim.Equals(String.Empty) Then

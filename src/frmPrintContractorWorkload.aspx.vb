@@ -40,14 +40,14 @@ Public Class frmPrintContractorWorkload
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        Dim EnglandUser As EC_User = GetUserFromSession()
+        Dim oUser As EC_User = GetUserFromSession()
 
         Dim strIniDate, strEndDate As String
         Dim strYearIni As String = ""
         Dim strYearEnd As String = ""
         Dim strQuarter As String = ""
 
-        If Not EnglandUser Is Nothing Then lblUser.Text = EnglandUser.Name & " " & EnglandUser.Surname
+        If Not oUser Is Nothing Then lblUser.Text = oUser.Name & " " & oUser.Surname
 
         ' The user and print date are set before the grid is bound.
         lblPrintDate.Text = Now.ToString(strDateFormat)

@@ -58,7 +58,7 @@ Public Class frmPrintGTByAreas
     ''' that starts in April, so Q4 falls in yearend.
     ''' </summary>
     Private Sub FillReport()
-        Dim EnglandUser As EC_User = GetUserFromSession()
+        Dim oUser As EC_User = GetUserFromSession()
         Dim strIniDate, strEndDate As String
         Dim strYearIni As String = ""
         Dim strYearEnd As String = ""
@@ -67,7 +67,7 @@ Public Class frmPrintGTByAreas
         If Not Request.QueryString("yearend") Is Nothing Then strYearEnd = Request.QueryString("yearend").Trim()
         If Not Request.QueryString("quarter") Is Nothing Then strQuarter = Request.QueryString("quarter").Trim()
 
-        If Not EnglandUser Is Nothing Then lblUser.Text = EnglandUser.Name & " " & EnglandUser.Surname
+        If Not oUser Is Nothing Then lblUser.Text = oUser.Name & " " & oUser.Surname
         lblPrintDate.Text = Now.ToString(strDateFormat)
         lblYears.Text = Server.HtmlEncode(strYearIni & " - " & strYearEnd)
 

@@ -71,9 +71,9 @@ Public Class frmPrintQSummary
     ''' </summary>
     Private Sub FillReport()
 
-        Dim objFormListUser As EC_User
+        Dim objUser As EC_User
 
-        objFormListUser = GetUserFromSession()
+        objUser = GetUserFromSession()
 
         Dim strYearIni As String = ""
         Dim strYearEnd As String = ""
@@ -90,8 +90,8 @@ Public Class frmPrintQSummary
             strQuarter = Request.QueryString("quarter").Trim()
         End If
 
-        If Not objFormListUser Is Nothing Then
-            Me.lblUser.Text = objFormListUser.Name & " " & objFormListUser.Surname
+        If Not objUser Is Nothing Then
+            Me.lblUser.Text = objUser.Name & " " & objUser.Surname
         End If
         ' Stamped with the server's local time.
         Me.lblPrintDate.Text = Now.ToString(strDateFormat)

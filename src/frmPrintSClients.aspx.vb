@@ -95,14 +95,14 @@ Public Class frmPrintSClient
     Private Sub FillReport()
         Dim oClient As New CAMS_BL.CC_Client
         Dim sParams As SearchClientParameters
-        Dim emUser As EC_User = GetUserFromSession()
+        Dim oUser As EC_User = GetUserFromSession()
 
         Dim dsClients As DataSet
         sParams = CType(Session("SClientParams"), SearchClientParameters)
 
 
         ' If no user is in session, the printed-by label is left empty.
-        If Not emUser Is Nothing Then lblUser.Text = Server.HtmlEncode(emUser.Name & " " & emUser.Surname)
+        If Not oUser Is Nothing Then lblUser.Text = Server.HtmlEncode(oUser.Name & " " & oUser.Surname)
         lblPrintDate.Text = Now.ToString(strDateFormat)
 
         strSymbol = ConfigurationSettings.AppSettings("Symbol")

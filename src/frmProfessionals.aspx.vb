@@ -283,7 +283,7 @@ Public Class frmProfessionals
 
     Private Function SetProperties() As CAMS_BL.EC_Professional
         Dim oProperties As New CAMS_BL.EC_Professional
-        Dim oSession As CAMS_ADMIN.EC_User = Me.GetUserFromSession
+        Dim oUser As CAMS_ADMIN.EC_User = Me.GetUserFromSession
         With oProperties
             If Not hdItemID.Value.Equals(String.Empty) Then
                 .ProfessionalID = CType(hdItemID.Value, Integer)
@@ -296,9 +296,9 @@ Public Class frmProfessionals
             .Mobile = Me.txtMobile.Text.Trim
             .Telephone = Me.txtTelephone.Text.Trim
             .Profession = Me.ddlProfession.SelectedValue
-            If oSession IsNot Nothing Then
-                .AddedBy = oSession.Login
-                .ChangedBy = oSession.Login
+            If oUser IsNot Nothing Then
+                .AddedBy = oUser.Login
+                .ChangedBy = oUser.Login
             End If
 
         End With
@@ -338,9 +338,9 @@ Public Class frmProfessionals
     Private Sub ShowItem(ByVal rowID As Integer)
         Try
             If dgResults.Items.Count > 0 Then
-                Dim sView As String = dgResults.Items(rowID).Cells(1).Text.Trim
-                If Not sView.Equals(String.Empty) Then
-                    LoadItem(CType(sView, Integer))
+                Dim sItemID As String = dgResults.Items(rowID).Cells(1).Text.Trim
+                If Not sItemID.Equals(String.Empty) Then
+                    LoadItem(CType(sItemID, Integer))
                 End If
             End If
         Catch ex As Exception

@@ -346,26 +346,26 @@ Public Class frmReminders
 
     Private Sub dgGTT_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles dgGTT.ItemDataBound
         Dim rowview As DataRowView
-        Dim lblTHw As Label
+        Dim lblTHm As Label
         If e.Item.ItemType <> ListItemType.Header Then
 
             ' Cell 0 gets a link that passes the row's ItemIndex to fnSelRow_GTT. That index
             ' later comes back in hdRowId_GTT.
             e.Item.Cells(0).Text = "<a href=""#"" onclick=""fnSelRow_GTT(" & e.Item.ItemIndex.ToString() & ")""><img src=""../images/view.gif"" border=0></a>"
             rowview = CType(e.Item.DataItem, DataRowView)
-            lblTHw = CType(e.Item.FindControl("lblTHm"), Label)
+            lblTHm = CType(e.Item.FindControl("lblTHm"), Label)
             ' DataItem is Nothing for rows that are not bound to data, so their label is
             ' blanked.
             If Not rowview Is Nothing Then
 
 
-                If Not lblTHw Is Nothing Then
-                    lblTHw.Text = rowview("THRESHOLD")
+                If Not lblTHm Is Nothing Then
+                    lblTHm.Text = rowview("THRESHOLD")
                 End If
 
             Else
-                If Not lblTHw Is Nothing Then
-                    lblTHw.Text = ""
+                If Not lblTHm Is Nothing Then
+                    lblTHm.Text = ""
                 End If
             End If
         End If
@@ -424,31 +424,31 @@ Public Class frmReminders
         If bSaveFailed Then RedirectToMsgPage(Constants.CONST_ERROR_UNEXPECTED)
     End Sub
     Private Sub saveReminders()
-        Dim lblRSw As Label
+        Dim lblTHw As Label
         Dim lblTTTRBRTw As Label
 
         Dim objReminder As New CC_Reminder
-        Dim [rem] As EC_Reminder
+        Dim oEC_Reminder As EC_Reminder
         Dim iRowDG As Integer
         ' Each row is updated in its own Try. A row that fails to parse or update is skipped and
         ' marked as failed, and the remaining rows are still saved.
         For iRowDG = 0 To dgRS.Items.Count - 1
-            [rem] = New EC_Reminder
+            oEC_Reminder = New EC_Reminder
             Try
-                lblRSw = CType(CType(CType(dgRS.Items(iRowDG), DataGridItem).Cells(3), TableCell).FindControl("lblTHw"), Label)
+                lblTHw = CType(CType(CType(dgRS.Items(iRowDG), DataGridItem).Cells(3), TableCell).FindControl("lblTHw"), Label)
                 lblTTTRBRTw = CType(CType(CType(dgRS.Items(iRowDG), DataGridItem).Cells(4), TableCell).FindControl("lblTTTRBRTw"), Label)
                 ' Cells(1) holds the reminder ID. Text that is not an integer throws here, and
                 ' that row is skipped.
-                [rem].ReminderID = Convert.ToInt32(CType(dgRS.Items(iRowDG), DataGridItem).Cells(1).Text.Trim)
-                If Not lblRSw Is Nothing Then
-                    [rem].Threshold = lblRSw.Text.Trim
+                oEC_Reminder.ReminderID = Convert.ToInt32(CType(dgRS.Items(iRowDG), DataGridItem).Cells(1).Text.Trim)
+                If Not lblTHw Is Nothing Then
+                    oEC_Reminder.Threshold = lblTHw.Text.Trim
                 End If
                 If Not lblTTTRBRTw Is Nothing Then
-                    [rem].TTTRBRT = lblTTTRBRTw.Text.Trim
+                    oEC_Reminder.TTTRBRT = lblTTTRBRTw.Text.Trim
                 End If
 
 
-                If Not objReminder.Update([rem], "") Then bSaveFailed = True
+                If Not objReminder.Update(oEC_Reminder, "") Then bSaveFailed = True
             Catch
                 bSaveFailed = True
             End Try

@@ -292,17 +292,17 @@ Public Class frmSClient
                 ElseIf dsclients.Tables(0).Rows(0).Item("record_count") < Convert.ToInt32(Me.txtRecordsPerPage.Text) Then
                     Me.PagingBar1.TotalNPages = 1
                 Else
-                    Dim auxValue As Object
-                    Dim intAux As Object
-                    Dim ValResult As Integer
-                    auxValue = dsclients.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(Me.txtRecordsPerPage.Text)
-                    intAux = Decimal.Round(auxValue, 0)
-                    If auxValue > intAux Then
-                        ValResult = intAux + 1
+                    Dim pagesRatio As Object
+                    Dim roundedPages As Object
+                    Dim totalPages As Integer
+                    pagesRatio = dsclients.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(Me.txtRecordsPerPage.Text)
+                    roundedPages = Decimal.Round(pagesRatio, 0)
+                    If pagesRatio > roundedPages Then
+                        totalPages = roundedPages + 1
                     Else
-                        ValResult = CType(intAux, Integer)
+                        totalPages = CType(roundedPages, Integer)
                     End If
-                    Me.PagingBar1.TotalNPages = ValResult
+                    Me.PagingBar1.TotalNPages = totalPages
                 End If
 
                 If dsclients.Tables(0).Rows.Count > 0 Then

@@ -150,10 +150,10 @@ Public Class frmUsers
 
     Private Sub LoadDropDownLists()
         Dim oControls As System.Data.DataSet
-        Dim oUser As New CC_User
+        Dim oUserCtrl As New CC_User
 
         Try
-            oControls = oUser.GetDataForControls
+            oControls = oUserCtrl.GetDataForControls
 
             If Not oControls Is Nothing Then
                 Util.FillDropDownList(oControls.Tables("ACCESSGROUPS").DefaultView, Me.ddlAccessGroup, "IDSEQUENCE", "DESCRIPTION", True, New ListItem("", ""))
@@ -174,10 +174,10 @@ Public Class frmUsers
 
     Private Sub RefreshResults(ByVal nPage As Integer, ByVal nRecordsPerPage As Integer)
         Dim oUsers As System.Data.DataSet
-        Dim oUser As New CC_User
+        Dim oUserCtrl As New CC_User
 
         Try
-            oUsers = oUser.GetUsers(nPage, CInt(Me.txtRecordsPerPage.Text))
+            oUsers = oUserCtrl.GetUsers(nPage, CInt(Me.txtRecordsPerPage.Text))
 
             If Not oUsers Is Nothing Then
                 If oUsers.Tables(0).Rows.Count = 0 Then
@@ -186,14 +186,14 @@ Public Class frmUsers
                     If oUsers.Tables(0).Rows(0).Item("record_count") < Convert.ToInt32(Me.txtRecordsPerPage.Text) Then
                         Me.PagingBar1.TotalNPages = 1
                     Else
-                        Dim nTotalPages As Object
-                        Dim nTotalPages2 As Object
-                        nTotalPages = oUsers.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(Me.txtRecordsPerPage.Text)
-                        nTotalPages2 = Decimal.Round(CDec(nTotalPages), 0)
-                        If nTotalPages > nTotalPages2 Then
-                            Me.PagingBar1.TotalNPages = nTotalPages2 + 1
+                        Dim pagesRatio As Object
+                        Dim roundedPages As Object
+                        pagesRatio = oUsers.Tables(0).Rows(0).Item("record_count") / Convert.ToInt32(Me.txtRecordsPerPage.Text)
+                        roundedPages = Decimal.Round(CDec(pagesRatio), 0)
+                        If pagesRatio > roundedPages Then
+                            Me.PagingBar1.TotalNPages = roundedPages + 1
                         Else
-                            Me.PagingBar1.TotalNPages = nTotalPages2
+                            Me.PagingBar1.TotalNPages = roundedPages
                         End If
                     End If
                 End If
