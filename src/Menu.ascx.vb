@@ -209,10 +209,9 @@ FINALIZE:
     Private Sub AddMenuElement(ByVal eType As MenuElementType, ByVal menuElem As MenuItem, ByVal level As Integer)
         Dim textoFormato As String = ""
         Dim strStyle_errMark As String = ""
-        Dim itemInErrorList As Object = IsInErrorMarkList(menuElem.Id)
         Dim i As Integer
 
-        If CBool(itemInErrorList) Then
+        If IsInErrorMarkList(menuElem.Id) Then
             strStyle_errMark = STYLE_ERROR_MARK
             For i = 0 To level - 2
                 textoFormato = textoFormato & "&nbsp;&nbsp;"
@@ -249,12 +248,10 @@ FINALIZE:
     End Sub
 
     Private Function IsInErrorMarkList(ByVal ItemId As Integer) As Boolean
-        Dim result As Object
         If _errorMarkList Is Nothing Then
             Return False
         End If
-        result = IIf((_errorMarkList.IndexOf("," & ItemId.ToString.Trim & ",") >= 0), True, False)
-        Return CBool(result)
+        Return _errorMarkList.IndexOf("," & ItemId.ToString.Trim & ",") >= 0
     End Function
 
     Private Sub lnbLogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnbLogout.Click

@@ -276,16 +276,13 @@ Partial Public Class frmCase
 
         If objManagers IsNot Nothing Then
 
-            Dim objRecipient As Recipient
             Dim i As Integer
             ' Each row of the first table adds one manager as a Cc recipient.
             For i = 0 To objManagers.Tables(0).Rows.Count - 1
                 ReDim Preserve arrTo(i)
                 arrTo(i) = New Recipient
-                objRecipient = arrTo(i)
-                objRecipient.Email = CType(objManagers.Tables(0).Rows(i).Item("EMAIL"), String)
-                objRecipient.SendAs = SendType.SEND_Cc
-                objRecipient = Nothing
+                arrTo(i).Email = CType(objManagers.Tables(0).Rows(i).Item("EMAIL"), String)
+                arrTo(i).SendAs = SendType.SEND_Cc
             Next
         End If
 

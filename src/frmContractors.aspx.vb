@@ -396,7 +396,7 @@ Public Class frmContractors
                         dgResults.Items.Item(i).CssClass = "PAGE_GRID_ALTERNATING"
                     End If
                 Next i
-                dgResults.Items.Item(CType(rowID, Integer)).CssClass = "PAGE_GRID_ITEM_SELECTED"
+                dgResults.Items.Item(rowID).CssClass = "PAGE_GRID_ITEM_SELECTED"
             End If
         Catch ex As Exception
         End Try

@@ -93,13 +93,13 @@ Public Class frmExportCases
         If ddlQuarter.Items.Count > 0 Then
             ' The fiscal year starts in April, so Apr–Jun is Q1, Jul–Sep Q2, later months Q3
             ' and Jan–Mar Q4.
-            If Date.Today.Month.ToString >= 4 And Date.Today.Month.ToString <= 6 Then
+            If Date.Today.Month >= 4 And Date.Today.Month <= 6 Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q1")
-            ElseIf Date.Today.Month.ToString >= 7 And Date.Today.Month.ToString <= 9 Then
+            ElseIf Date.Today.Month >= 7 And Date.Today.Month <= 9 Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q2")
-            ElseIf Date.Today.Month.ToString >= 8 And Date.Today.Month.ToString <= 12 Then
+            ElseIf Date.Today.Month >= 8 And Date.Today.Month <= 12 Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q3")
-            ElseIf Date.Today.Month.ToString >= 1 And Date.Today.Month.ToString <= 3 Then
+            ElseIf Date.Today.Month >= 1 And Date.Today.Month <= 3 Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q4")
                 ' Jan–Mar belongs to the fiscal year that began the previous April, so the
                 ' range moves back one year: in February 2024 it becomes 2023–2024.

@@ -436,7 +436,7 @@ Public Class frmGrantTypes
 
     Private Sub PagingBar1_ChangePage(ByVal sender As System.Object, ByVal e As PACNET.WebControls.ChangePageEventArgs) Handles PagingBar1.ChangePage
         'Update list according to selected page.
-        RefreshResults(CType(e.SelectedPage, Integer), txtRecordsPerPage.Text)
+        RefreshResults(e.SelectedPage, txtRecordsPerPage.Text)
     End Sub
 #End Region
 

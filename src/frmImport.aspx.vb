@@ -185,155 +185,151 @@ Public Class frmImport
 
                     For i = 0 To oSheet.Rows.Count - 1
 
-
-                        Dim oSheet2 As Excel.Worksheet
-                        oSheet2 = oSheet
-
-                        yRange = oSheet2.Range("AD" & (i + 1))
+                        yRange = oSheet.Range("AD" & (i + 1))
                         sDate = ""
                         If yRange.Text <> String.Empty Then
 
                             If (i + 1) <> 1 Then
-                                If (ValidateLength(oSheet2.Range("A1").Text, oSheet2.Range("A" & (i + 1)).Text, 6) And _
-                                    ValidateFormatDate(oSheet2.Range("F1").Text, oSheet2.Range("F" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("J1").Text, oSheet2.Range("J" & (i + 1)).Text) And _
-                                    ValidateLength(oSheet2.Range("G1").Text, oSheet2.Range("G" & (i + 1)).Text, 12) And _
-                                    ValidateLength(oSheet2.Range("H1").Text, oSheet2.Range("H" & (i + 1)).Text, 9) And _
-                                    ValidateLength(oSheet2.Range("I1").Text, oSheet2.Range("I" & (i + 1)).Text, 2) And _
-                                    ValidateFormatDate(oSheet2.Range("K1").Text, oSheet2.Range("K" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("L1").Text, oSheet2.Range("L" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("M1").Text, oSheet2.Range("M" & (i + 1)).Text) And _
-                                    ValidateLength(oSheet2.Range("N1").Text, oSheet2.Range("N" & (i + 1)).Text, 2) And _
-                                    ValidateFormatDate(oSheet2.Range("S1").Text, oSheet2.Range("S" & (i + 1)).Text) And _
-                                    ValidateLength(oSheet2.Range("O1").Text, oSheet2.Range("O" & (i + 1)).Text, 3) And _
-                                    ValidateLength(oSheet2.Range("P1").Text, oSheet2.Range("P" & (i + 1)).Text, 10) And _
-                                    ValidateLength(oSheet2.Range("Q1").Text, oSheet2.Range("Q" & (i + 1)).Text, 3) And _
-                                    ValidateFormatDate(oSheet2.Range("T1").Text, oSheet2.Range("T" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("U1").Text, oSheet2.Range("U" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("W1").Text, oSheet2.Range("W" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("X1").Text, oSheet2.Range("X" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("Y1").Text, oSheet2.Range("Y" & (i + 1)).Text) And _
-                                    ValidateFormatDate(oSheet2.Range("AE1").Text, oSheet2.Range("AE" & (i + 1)).Text) And _
-                                    ValidateFormatNumber(oSheet2.Range("Z1").Text, oSheet2.Range("Z" & (i + 1)).Text) And _
-                                    ValidateFormatNumber(oSheet2.Range("AA1").Text, oSheet2.Range("AA" & (i + 1)).Text) And _
-                                    ValidateFormatNumber(oSheet2.Range("AB1").Text, oSheet2.Range("AB" & (i + 1)).Text) And _
-                                    ValidateFormatNumber(oSheet2.Range("AC1").Text, oSheet2.Range("AC" & (i + 1)).Text) And _
-                                    ValidateLength(oSheet2.Range("AD1").Text, oSheet2.Range("AD" & (i + 1)).Text, 2) And _
-                                    ValidateLength(oSheet2.Range("AF1").Text, oSheet2.Range("AF" & (i + 1)).Text, 2)) Then
+                                If (ValidateLength(oSheet.Range("A1").Text, oSheet.Range("A" & (i + 1)).Text, 6) And _
+                                    ValidateFormatDate(oSheet.Range("F1").Text, oSheet.Range("F" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("J1").Text, oSheet.Range("J" & (i + 1)).Text) And _
+                                    ValidateLength(oSheet.Range("G1").Text, oSheet.Range("G" & (i + 1)).Text, 12) And _
+                                    ValidateLength(oSheet.Range("H1").Text, oSheet.Range("H" & (i + 1)).Text, 9) And _
+                                    ValidateLength(oSheet.Range("I1").Text, oSheet.Range("I" & (i + 1)).Text, 2) And _
+                                    ValidateFormatDate(oSheet.Range("K1").Text, oSheet.Range("K" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("L1").Text, oSheet.Range("L" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("M1").Text, oSheet.Range("M" & (i + 1)).Text) And _
+                                    ValidateLength(oSheet.Range("N1").Text, oSheet.Range("N" & (i + 1)).Text, 2) And _
+                                    ValidateFormatDate(oSheet.Range("S1").Text, oSheet.Range("S" & (i + 1)).Text) And _
+                                    ValidateLength(oSheet.Range("O1").Text, oSheet.Range("O" & (i + 1)).Text, 3) And _
+                                    ValidateLength(oSheet.Range("P1").Text, oSheet.Range("P" & (i + 1)).Text, 10) And _
+                                    ValidateLength(oSheet.Range("Q1").Text, oSheet.Range("Q" & (i + 1)).Text, 3) And _
+                                    ValidateFormatDate(oSheet.Range("T1").Text, oSheet.Range("T" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("U1").Text, oSheet.Range("U" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("W1").Text, oSheet.Range("W" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("X1").Text, oSheet.Range("X" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("Y1").Text, oSheet.Range("Y" & (i + 1)).Text) And _
+                                    ValidateFormatDate(oSheet.Range("AE1").Text, oSheet.Range("AE" & (i + 1)).Text) And _
+                                    ValidateFormatNumber(oSheet.Range("Z1").Text, oSheet.Range("Z" & (i + 1)).Text) And _
+                                    ValidateFormatNumber(oSheet.Range("AA1").Text, oSheet.Range("AA" & (i + 1)).Text) And _
+                                    ValidateFormatNumber(oSheet.Range("AB1").Text, oSheet.Range("AB" & (i + 1)).Text) And _
+                                    ValidateFormatNumber(oSheet.Range("AC1").Text, oSheet.Range("AC" & (i + 1)).Text) And _
+                                    ValidateLength(oSheet.Range("AD1").Text, oSheet.Range("AD" & (i + 1)).Text, 2) And _
+                                    ValidateLength(oSheet.Range("AF1").Text, oSheet.Range("AF" & (i + 1)).Text, 2)) Then
 
                                     'Begin Generate Table XML
                                     sbFinal.Append("<TABLA")
-                                    sbFinal.Append(" CASEID=""" & TestString(oSheet2.Range("A" & (i + 1)).Text) & """")    '1 Case ID
-                                    sbFinal.Append(" SURNAME=""" & TestString(oSheet2.Range("B" & (i + 1)).Text) & """")    '2 Surname
-                                    sbFinal.Append(" NAME=""" & TestString(oSheet2.Range("C" & (i + 1)).Text) & """")   '3 Name
-                                    sbFinal.Append(" TITLEDESC=""" & TestString(oSheet2.Range("D" & (i + 1)).Text) & """")  '4 title
-                                    sbFinal.Append(" ADDRESS=""" & TestString(oSheet2.Range("E" & (i + 1)).Text) & """")    '5 case address
-                                    If TestString(oSheet2.Range("F" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '6 dob
+                                    sbFinal.Append(" CASEID=""" & TestString(oSheet.Range("A" & (i + 1)).Text) & """")    '1 Case ID
+                                    sbFinal.Append(" SURNAME=""" & TestString(oSheet.Range("B" & (i + 1)).Text) & """")    '2 Surname
+                                    sbFinal.Append(" NAME=""" & TestString(oSheet.Range("C" & (i + 1)).Text) & """")   '3 Name
+                                    sbFinal.Append(" TITLEDESC=""" & TestString(oSheet.Range("D" & (i + 1)).Text) & """")  '4 title
+                                    sbFinal.Append(" ADDRESS=""" & TestString(oSheet.Range("E" & (i + 1)).Text) & """")    '5 case address
+                                    If TestString(oSheet.Range("F" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '6 dob
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("F" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("F" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" DOB=""" & sDate & """")   '6 dob
-                                    sbFinal.Append(" TEL=""" & TestString(oSheet2.Range("G" & (i + 1)).Text) & """")    '7 telephone
-                                    sbFinal.Append(" APPLIDN=""" & TestString(oSheet2.Range("H" & (i + 1)).Text) & """")   '8 applicantid
-                                    sbFinal.Append(" HA=""" & TestString(oSheet2.Range("I" & (i + 1)).Text).Trim & """")    '9 ha
-                                    If TestString(oSheet2.Range("J" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '10 Schedule
+                                    sbFinal.Append(" TEL=""" & TestString(oSheet.Range("G" & (i + 1)).Text) & """")    '7 telephone
+                                    sbFinal.Append(" APPLIDN=""" & TestString(oSheet.Range("H" & (i + 1)).Text) & """")   '8 applicantid
+                                    sbFinal.Append(" HA=""" & TestString(oSheet.Range("I" & (i + 1)).Text).Trim & """")    '9 ha
+                                    If TestString(oSheet.Range("J" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '10 Schedule
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("J" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("J" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" SCHEDULE=""" & sDate & """")   '10 Schedule
-                                    If TestString(oSheet2.Range("K" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '11 client
+                                    If TestString(oSheet.Range("K" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '11 client
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("K" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("K" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" CLIENT=""" & sDate & """")   '11 client
-                                    If TestString(oSheet2.Range("L" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '12 visit
+                                    If TestString(oSheet.Range("L" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '12 visit
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("L" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("L" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" VISIT=""" & sDate & """")   '12 visit
-                                    If TestString(oSheet2.Range("M" & (i + 1)).Text).Trim.Equals(String.Empty) Then       '13 Amended
+                                    If TestString(oSheet.Range("M" & (i + 1)).Text).Trim.Equals(String.Empty) Then       '13 Amended
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("M" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("M" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" AMENDED=""" & sDate & """")    '13 Amended
 
-                                    sbFinal.Append(" GO=""" & TestString(oSheet2.Range("N" & (i + 1)).Text) & """")    '14 go
-                                    sbFinal.Append(" GTYPE=""" & TestString(oSheet2.Range("O" & (i + 1)).Text) & """")   '15 GTYPE
-                                    sbFinal.Append(" REFNUM=""" & TestString(oSheet2.Range("P" & (i + 1)).Text) & """")    '16 refnum
-                                    sbFinal.Append(" SGTYPE=""" & TestString(oSheet2.Range("Q" & (i + 1)).Text) & """")    '17 sgtype
-                                    sbFinal.Append(" SREFNUM=""" & TestString(oSheet2.Range("R" & (i + 1)).Text) & """")    '18 srefnum
-                                    If TestString(oSheet2.Range("S" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '19 application
+                                    sbFinal.Append(" GO=""" & TestString(oSheet.Range("N" & (i + 1)).Text) & """")    '14 go
+                                    sbFinal.Append(" GTYPE=""" & TestString(oSheet.Range("O" & (i + 1)).Text) & """")   '15 GTYPE
+                                    sbFinal.Append(" REFNUM=""" & TestString(oSheet.Range("P" & (i + 1)).Text) & """")    '16 refnum
+                                    sbFinal.Append(" SGTYPE=""" & TestString(oSheet.Range("Q" & (i + 1)).Text) & """")    '17 sgtype
+                                    sbFinal.Append(" SREFNUM=""" & TestString(oSheet.Range("R" & (i + 1)).Text) & """")    '18 srefnum
+                                    If TestString(oSheet.Range("S" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '19 application
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("S" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("S" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" APPLICATION=""" & sDate & """") '19 application
-                                    If TestString(oSheet2.Range("T" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '20 approved
+                                    If TestString(oSheet.Range("T" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '20 approved
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("T" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("T" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" APPROVED=""" & sDate & """") '20 approved
-                                    If TestString(oSheet2.Range("U" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '21 revised
+                                    If TestString(oSheet.Range("U" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '21 revised
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("U" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("U" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" REVISED=""" & sDate & """")    '21 revised
 
-                                    sbFinal.Append(" CONTRACTORNAME=""" & TestString(oSheet2.Range("V" & (i + 1)).Text) & """")    '22 <contractorname>
-                                    If TestString(oSheet2.Range("W" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '23 <onsite>
+                                    sbFinal.Append(" CONTRACTORNAME=""" & TestString(oSheet.Range("V" & (i + 1)).Text) & """")    '22 <contractorname>
+                                    If TestString(oSheet.Range("W" & (i + 1)).Text).Trim.Equals(String.Empty) Then     '23 <onsite>
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("W" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("W" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" ONSITE=""" & sDate & """") '23 <onsite>
-                                    If TestString(oSheet2.Range("X" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '24 coms
+                                    If TestString(oSheet.Range("X" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '24 coms
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("X" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("X" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" COMS=""" & sDate & """")   '24 coms
-                                    If TestString(oSheet2.Range("Y" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '25 comp
+                                    If TestString(oSheet.Range("Y" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '25 comp
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("Y" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("Y" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
                                     sbFinal.Append(" COMP=""" & sDate & """")   '25 comp
 
-                                    sbFinal.Append(" OVCOST=""" & TestString(oSheet2.Range("Z" & (i + 1)).Text) & """")    '26 <ovcost>
-                                    sbFinal.Append(" CGRANT=""" & TestString(oSheet2.Range("AA" & (i + 1)).Text) & """")   '27 <cgrant>
-                                    sbFinal.Append(" SOVCOST=""" & TestString(oSheet2.Range("AB" & (i + 1)).Text) & """")   '28 <sovcost>
-                                    sbFinal.Append(" SCGRANT=""" & TestString(oSheet2.Range("AC" & (i + 1)).Text) & """")   '29 <scgrant>
+                                    sbFinal.Append(" OVCOST=""" & TestString(oSheet.Range("Z" & (i + 1)).Text) & """")    '26 <ovcost>
+                                    sbFinal.Append(" CGRANT=""" & TestString(oSheet.Range("AA" & (i + 1)).Text) & """")   '27 <cgrant>
+                                    sbFinal.Append(" SOVCOST=""" & TestString(oSheet.Range("AB" & (i + 1)).Text) & """")   '28 <sovcost>
+                                    sbFinal.Append(" SCGRANT=""" & TestString(oSheet.Range("AC" & (i + 1)).Text) & """")   '29 <scgrant>
 
-                                    sbFinal.Append(" STATUS=""" & TestString(oSheet2.Range("AD" & (i + 1)).Text) & """")  '30 <status>
-                                    If TestString(oSheet2.Range("AE" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '31 <canc_date>
+                                    sbFinal.Append(" STATUS=""" & TestString(oSheet.Range("AD" & (i + 1)).Text) & """")  '30 <status>
+                                    If TestString(oSheet.Range("AE" & (i + 1)).Text).Trim.Equals(String.Empty) Then        '31 <canc_date>
                                         sDate = ""
                                     Else
-                                        dDate = Date.Parse(TestString(oSheet2.Range("AE" & (i + 1)).Text), myDTFI)
+                                        dDate = Date.Parse(TestString(oSheet.Range("AE" & (i + 1)).Text), myDTFI)
                                         sDate = dDate.ToString(strDBDateFormat)
                                     End If
 
                                     sbFinal.Append(" CANCDATE=""" & sDate & """")   '31 <canc_date>
 
-                                    sbFinal.Append(" REASONCODE=""" & TestString(oSheet2.Range("AF" & (i + 1)).Text) & """")   '32 <reason_code>
-                                    sbFinal.Append(" COMMENT=""" & TestString(oSheet2.Range("AG" & (i + 1)).Text) & """")  '33 <comment>
+                                    sbFinal.Append(" REASONCODE=""" & TestString(oSheet.Range("AF" & (i + 1)).Text) & """")   '32 <reason_code>
+                                    sbFinal.Append(" COMMENT=""" & TestString(oSheet.Range("AG" & (i + 1)).Text) & """")  '33 <comment>
 
                                     sbFinal.Append("></TABLA>" + vbCrLf)
                                     'End Genrate Table XML
@@ -348,7 +344,6 @@ Public Class frmImport
                             sbFinal.Append("</ROOT>")
                             Exit For
                         End If
-                        oSheet2 = Nothing
 
                     Next
 

@@ -42,11 +42,6 @@ Public Class frmPrintContractorWorkload
         'Put user code to initialize the page here
         Dim oUser As EC_User = GetUserFromSession()
 
-        Dim strIniDate, strEndDate As String
-        Dim strYearIni As String = ""
-        Dim strYearEnd As String = ""
-        Dim strQuarter As String = ""
-
         If Not oUser Is Nothing Then lblUser.Text = oUser.Name & " " & oUser.Surname
 
         ' The user and print date are set before the grid is bound.

@@ -206,7 +206,7 @@ Public Class frmReminders
         Dim i As Integer
         Try
             If dgGTT.Items.Count > 0 Then
-                hdItemID_GTT.Value = CType(dgGTT.Items(rowID), DataGridItem).Cells(1).Text
+                hdItemID_GTT.Value = dgGTT.Items(rowID).Cells(1).Text
 
                 ' Restores the alternating styles before marking the selected row. For
                 ' example, rows 0 and 2 get PAGE_GRID_ITEM and row 1 gets
@@ -230,7 +230,7 @@ Public Class frmReminders
         Dim i As Integer
         Try
             If dgRS.Items.Count > 0 Then
-                hdItemID_RS.Value = CType(dgRS.Items(rowID), DataGridItem).Cells(1).Text
+                hdItemID_RS.Value = dgRS.Items(rowID).Cells(1).Text
 
                 For i = 0 To dgRS.Items.Count - 1
                     If i Mod 2 = 0 Then
@@ -251,7 +251,7 @@ Public Class frmReminders
         txtThresholdM.Text = String.Empty
         ' Cells(2) must hold the lblTHm template label. The column order in the markup has to
         ' match these indexes.
-        Dim lblT As Label = CType(CType(CType(dgGTT.Items(rowID), DataGridItem).Cells(2), TableCell).FindControl("lblTHm"), Label)
+        Dim lblT As Label = CType(dgGTT.Items(rowID).Cells(2).FindControl("lblTHm"), Label)
         Try
             If dgGTT.Items.Count > 0 Then
                 If Not lblT Is Nothing Then
@@ -270,12 +270,12 @@ Public Class frmReminders
         txtThresholdW.Text = String.Empty
         txtTTTRBRT.Text = String.Empty
         ' In this grid the threshold is in Cells(3) and TTTRBRT is in Cells(4).
-        Dim lblT As Label = CType(CType(CType(dgRS.Items(rowID), DataGridItem).Cells(3), TableCell).FindControl("lblTHw"), Label)
-        Dim lblTBR As Label = CType(CType(CType(dgRS.Items(rowID), DataGridItem).Cells(4), TableCell).FindControl("lblTTTRBRTw"), Label)
+        Dim lblT As Label = CType(dgRS.Items(rowID).Cells(3).FindControl("lblTHw"), Label)
+        Dim lblTBR As Label = CType(dgRS.Items(rowID).Cells(4).FindControl("lblTTTRBRTw"), Label)
 
 
         ' Rows whose ID in Cells(1) is "2" or "4" show the threshold as read-only.
-        If CType(dgRS.Items(rowID), DataGridItem).Cells(1).Text.Trim.Equals("2") Or CType(dgRS.Items(rowID), DataGridItem).Cells(1).Text.Trim.Equals("4") Then
+        If dgRS.Items(rowID).Cells(1).Text.Trim.Equals("2") Or dgRS.Items(rowID).Cells(1).Text.Trim.Equals("4") Then
             txtThresholdW.ReadOnly = True
             txtThresholdW.CssClass = "PAGE_CONTROL_READONLY"
         Else
@@ -320,7 +320,7 @@ Public Class frmReminders
         If Not hdRowId_GTT.Value.Equals(String.Empty) Then
             Dim rowId As Integer
             rowId = CType(hdRowId_GTT.Value, Integer)
-            Dim lblT As Label = CType(CType(CType(dgGTT.Items(rowId), DataGridItem).Cells(2), TableCell).FindControl("lblTHm"), Label)
+            Dim lblT As Label = CType(dgGTT.Items(rowId).Cells(2).FindControl("lblTHm"), Label)
 
 
             If Not lblT Is Nothing Then
@@ -332,8 +332,8 @@ Public Class frmReminders
         If Not hdRowId_RS.Value.Equals(String.Empty) Then
             Dim rowId As Integer
             rowId = CType(hdRowId_RS.Value, Integer)
-            Dim lblTw As Label = CType(CType(CType(dgRS.Items(rowId), DataGridItem).Cells(3), TableCell).FindControl("lblTHw"), Label)
-            Dim lblTBRw As Label = CType(CType(CType(dgRS.Items(rowId), DataGridItem).Cells(4), TableCell).FindControl("lblTTTRBRTw"), Label)
+            Dim lblTw As Label = CType(dgRS.Items(rowId).Cells(3).FindControl("lblTHw"), Label)
+            Dim lblTBRw As Label = CType(dgRS.Items(rowId).Cells(4).FindControl("lblTTTRBRTw"), Label)
 
             ' Both labels are written only when lblTHw is found.
             If Not lblTw Is Nothing Then
@@ -435,11 +435,11 @@ Public Class frmReminders
         For iRowDG = 0 To dgRS.Items.Count - 1
             oEC_Reminder = New EC_Reminder
             Try
-                lblTHw = CType(CType(CType(dgRS.Items(iRowDG), DataGridItem).Cells(3), TableCell).FindControl("lblTHw"), Label)
-                lblTTTRBRTw = CType(CType(CType(dgRS.Items(iRowDG), DataGridItem).Cells(4), TableCell).FindControl("lblTTTRBRTw"), Label)
+                lblTHw = CType(dgRS.Items(iRowDG).Cells(3).FindControl("lblTHw"), Label)
+                lblTTTRBRTw = CType(dgRS.Items(iRowDG).Cells(4).FindControl("lblTTTRBRTw"), Label)
                 ' Cells(1) holds the reminder ID. Text that is not an integer throws here, and
                 ' that row is skipped.
-                oEC_Reminder.ReminderID = Convert.ToInt32(CType(dgRS.Items(iRowDG), DataGridItem).Cells(1).Text.Trim)
+                oEC_Reminder.ReminderID = Convert.ToInt32(dgRS.Items(iRowDG).Cells(1).Text.Trim)
                 If Not lblTHw Is Nothing Then
                     oEC_Reminder.Threshold = lblTHw.Text.Trim
                 End If
@@ -464,11 +464,11 @@ Public Class frmReminders
         For iRowDG = 0 To dgGTT.Items.Count - 1
             grt = New EC_GrantType
             Try
-                lblTHm = CType(CType(CType(dgGTT.Items(iRowDG), DataGridItem).Cells(2), TableCell).FindControl("lblTHm"), Label)
+                lblTHm = CType(dgGTT.Items(iRowDG).Cells(2).FindControl("lblTHm"), Label)
                 ' Cells(3) holds the description. It is sent back with the threshold as shown
                 ' in the grid; the &nbsp; of an empty cell goes back as an empty description.
-                grt.GrantTypeID = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(1).Text.Trim
-                grt.Description = CType(dgGTT.Items(iRowDG), DataGridItem).Cells(3).Text.Trim.Replace("&nbsp;", "")
+                grt.GrantTypeID = dgGTT.Items(iRowDG).Cells(1).Text.Trim
+                grt.Description = dgGTT.Items(iRowDG).Cells(3).Text.Trim.Replace("&nbsp;", "")
                 If Not lblTHm Is Nothing Then
                     grt.Threshold = lblTHm.Text.Trim
                 End If

@@ -349,16 +349,16 @@ Public Class frmSClient
 
         Try
             If dgResults.Items.Count > 0 Then
-                hdItemID.Value = CType(dgResults.Items(rowID), TableRow).Cells(4).Text
+                hdItemID.Value = dgResults.Items(rowID).Cells(4).Text
                 For nIndex = 0 To dgResults.Items.Count - 1
                     If nIndex Mod 2 = 0 Then
-                        CType(dgResults.Items(nIndex), WebControls.WebControl).CssClass = "PAGE_GRID_ITEM"
+                        dgResults.Items(nIndex).CssClass = "PAGE_GRID_ITEM"
                     Else
-                        CType(dgResults.Items(nIndex), WebControls.WebControl).CssClass = "PAGE_GRID_ALTERNATING"
+                        dgResults.Items(nIndex).CssClass = "PAGE_GRID_ALTERNATING"
                     End If
                 Next
 
-                CType(dgResults.Items(rowID), WebControls.WebControl).CssClass = "PAGE_GRID_ITEM_SELECTED"
+                dgResults.Items(rowID).CssClass = "PAGE_GRID_ITEM_SELECTED"
 
             End If
         Catch ex As Exception

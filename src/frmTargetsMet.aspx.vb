@@ -93,13 +93,13 @@ Public Class frmTargetsMet
 
         'Setting quarter 
         If ddlQuarter.Items.Count > 0 Then
-            If (DateTime.Today.Month.ToString >= 4 And DateTime.Today.Month.ToString <= 6) Then
+            If (DateTime.Today.Month >= 4 And DateTime.Today.Month <= 6) Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q1")
-            ElseIf (DateTime.Today.Month.ToString >= 7 And DateTime.Today.Month.ToString <= 9) Then
+            ElseIf (DateTime.Today.Month >= 7 And DateTime.Today.Month <= 9) Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q2")
-            ElseIf (DateTime.Today.Month.ToString >= 8 And DateTime.Today.Month.ToString <= 12) Then
+            ElseIf (DateTime.Today.Month >= 8 And DateTime.Today.Month <= 12) Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q3")
-            ElseIf (DateTime.Today.Month.ToString >= 1 And DateTime.Today.Month.ToString <= 3) Then
+            ElseIf (DateTime.Today.Month >= 1 And DateTime.Today.Month <= 3) Then
                 Util.SelectValueFromDropDown(ddlQuarter, "Q4")
                 txtYearIni.Text = DateTime.Today.Year - 1
                 txtYearEnd.Text = DateTime.Today.Year

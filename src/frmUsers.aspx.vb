@@ -358,7 +358,7 @@ Public Class frmUsers
 
     Private Sub dgResults_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles dgResults.ItemDataBound
         If e.Item.ItemType <> ListItemType.Header Then
-            CType(e.Item, TableRow).Cells(0).Text = "<a href=""#"" onclick=""fnSelRow(" + e.Item.ItemIndex.ToString + ")""><img src=""../images/view.gif"" border=0></a>"
+            e.Item.Cells(0).Text = "<a href=""#"" onclick=""fnSelRow(" + e.Item.ItemIndex.ToString + ")""><img src=""../images/view.gif"" border=0></a>"
         End If
     End Sub
 
@@ -368,17 +368,17 @@ Public Class frmUsers
         Try
             If Me.dgResults.Items.Count > 0 Then
                 Me.hdAction.Value = "U"
-                Me.hdItemID.Value = CType(Me.dgResults.Items(rowID), TableRow).Cells(1).Text
+                Me.hdItemID.Value = Me.dgResults.Items(rowID).Cells(1).Text
 
                 For i = 0 To Me.dgResults.Items.Count - 1
                     If (i Mod 2) = 0 Then
-                        CType(Me.dgResults.Items(i), WebControls.WebControl).CssClass = "PAGE_GRID_ITEM"
+                        Me.dgResults.Items(i).CssClass = "PAGE_GRID_ITEM"
                     Else
-                        CType(Me.dgResults.Items(i), WebControls.WebControl).CssClass = "PAGE_GRID_ALTERNATING"
+                        Me.dgResults.Items(i).CssClass = "PAGE_GRID_ALTERNATING"
                     End If
                 Next
 
-                CType(Me.dgResults.Items(rowID), WebControls.WebControl).CssClass = "PAGE_GRID_ITEM_SELECTED"
+                Me.dgResults.Items(rowID).CssClass = "PAGE_GRID_ITEM_SELECTED"
             End If
         Catch ex As Exception
         End Try
@@ -387,7 +387,7 @@ Public Class frmUsers
     Private Sub ShowItem(ByVal rowID As Integer)
         Try
             If Me.dgResults.Items.Count > 0 Then
-                Dim sItemID As String = CType(Me.dgResults.Items(rowID), TableRow).Cells(1).Text.Trim
+                Dim sItemID As String = Me.dgResults.Items(rowID).Cells(1).Text.Trim
                 If Not sItemID.Equals(String.Empty) Then
                     Me.LoadItem(CType(sItemID, Integer))
                 End If
