@@ -21,6 +21,8 @@ Partial Public Class frmCase
     'See base class: CAMSBasePage 
 
 
+#Region "Declarations"
+
     'Declare DateTimeFormatInfo 
     Private myDTFI As New System.Globalization.DateTimeFormatInfo()
 
@@ -32,6 +34,8 @@ Partial Public Class frmCase
     ''' not always a literal slash.
     ''' </summary>
     Private strDateFormat As String = "dd/MM/yyyy"
+
+#End Region
 
 
 End Class

@@ -1,8 +1,0 @@
-Partial Public Class frmCase
-    Inherits CAMSBasePage
-
-#Region "Declarations"
-
-#End Region
-
-End Class
