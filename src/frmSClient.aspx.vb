@@ -135,7 +135,7 @@ Public Class frmSClient
         End If
 
         If Not IsPostBack Then
-            'v1.1 (Followup issue t0746) - Set the text in the admin menu
+            'Set the text in the admin menu
             Dim strScript As New System.Text.StringBuilder
 
             strScript.Append("<script language='Javascript'>")

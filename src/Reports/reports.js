@@ -1,5 +1,6 @@
 // The report pages' client script: year checks and the Export buttons that open the download pages.
-// One message a mistake: the blurs that the alert and the focus back cause show none until the user types or clicks again.
+// One alert for each mistake: the blurs caused by the alert and by the focus moving back raise no
+// further alert until the user types or clicks again.
 var yearAlerted = false;
 document.addEventListener('keydown', function () { yearAlerted = false; }, true);
 document.addEventListener('mousedown', function () { yearAlerted = false; }, true);
