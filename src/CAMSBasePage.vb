@@ -159,9 +159,9 @@ Public Class CAMSBasePage
     Protected Function GetUserFromSession() As EC_User
         Try
             Dim userFromSession As EC_User
-            Dim deserialUser As New XmlSerializer(GetType(EC_User))
+            Dim userSerializer As New XmlSerializer(GetType(EC_User))
             Dim userReader As New StringReader(Me.Session.Item(Constants.CONST_TYPE_SESSION_NAME))
-            userFromSession = CType(deserialUser.Deserialize(userReader), EC_User)
+            userFromSession = CType(userSerializer.Deserialize(userReader), EC_User)
             If Not userFromSession Is Nothing Then
                 Return userFromSession
             Else

@@ -86,11 +86,11 @@ Partial Public Class frmLogin
     End Function
 
     Private Sub CreateSession(ByVal prmUser As EC_User)
-        Dim lSerField As New System.Xml.Serialization.XmlSerializer(prmUser.GetType)
+        Dim lSerializer As New System.Xml.Serialization.XmlSerializer(prmUser.GetType)
         Dim lWriteUserData As New System.IO.StringWriter
         Dim lstrUserString As String
 
-        lSerField.Serialize(lWriteUserData, prmUser)
+        lSerializer.Serialize(lWriteUserData, prmUser)
         lstrUserString = lWriteUserData.ToString
         Session.Add(Constants.CONST_TYPE_SESSION_NAME, lstrUserString)
         Try

@@ -270,7 +270,7 @@ Partial Public Class frmCase
         Dim objManagers As DataSet
         Dim objSysAdmin As New CAMS_ADMIN.CC_User
         objManagers = objSysAdmin.GetManagersToNotify
-        Dim objECUserToB As CAMS_ADMIN.EC_User
+        Dim objECUserTo As CAMS_ADMIN.EC_User
 
         Dim objNotification As New Notification(Me.txtCaseId.Text.Trim, Me.txtApplNIN.Text.Trim)
 
@@ -287,10 +287,10 @@ Partial Public Class frmCase
         End If
 
         Dim strToEmail As String
-        objECUserToB = objSysAdmin.GetUserByID(prmUserId)
+        objECUserTo = objSysAdmin.GetUserByID(prmUserId)
 
-        If objECUserToB IsNot Nothing Then
-            strToEmail = objECUserToB.Email
+        If objECUserTo IsNot Nothing Then
+            strToEmail = objECUserTo.Email
         End If
 
 
